@@ -165,7 +165,7 @@ namespace BrimeVia
                 InterprocessServer.MessageHandler h = new InterprocessServer.MessageHandler(OnServerRequest);
                 // The handle gives the SDK a window to post its request message to. Any positive
                 // return means the SDK was not found, and the form then closes.
-                int i = f_server.Start(this.Handle, "SPS", "Module", h);
+                int i = f_server.Start(this.Handle, "TORDALOR", "Module", h);
                 if (i > 0)
                 {
                     throw new Exception(String.Format("Could not find CytaNix SDK. Error Code={0}", Convert.ToString(i)));

@@ -61,7 +61,7 @@ namespace BrimeVia.Forms
             this.btnSubmit.IsPrimaryButton = true;
             this.btnSubmit.Location = new System.Drawing.Point(514, 409);
             this.btnSubmit.Name = "btnSubmit";
-            this.btnSubmit.SelectedButtonLength = BrimeVia.BaseControls.Button.ButtonLength.Normal;
+            this.btnSubmit.SelectedButtonLength = BrimeVia.BaseControls.Button.ButtonLength.Standard;
             this.btnSubmit.Size = new System.Drawing.Size(77, 26);
             this.btnSubmit.TabIndex = 12;
             this.btnSubmit.Text = "Submit";
@@ -80,7 +80,7 @@ namespace BrimeVia.Forms
             this.btnCancel.IsPrimaryButton = false;
             this.btnCancel.Location = new System.Drawing.Point(597, 409);
             this.btnCancel.Name = "btnCancel";
-            this.btnCancel.SelectedButtonLength = BrimeVia.BaseControls.Button.ButtonLength.Normal;
+            this.btnCancel.SelectedButtonLength = BrimeVia.BaseControls.Button.ButtonLength.Standard;
             this.btnCancel.Size = new System.Drawing.Size(77, 26);
             this.btnCancel.TabIndex = 13;
             this.btnCancel.Text = "Cancel";

@@ -207,7 +207,7 @@ namespace BrimeVia.Forms
                     bool boolPaymentInformationChangedInSomeSignificantWay = false;
                     if (PaymentInformationFromVaultGuid.Length > 0)
                     {
-                        if (creditCardPayment.VaultStorage.Service == NorvaRen.Client.Request_v1.VaultStorageType.VaultServiceType.GetOrCreate) boolPaymentInformationChangedInSomeSignificantWay = true;
+                        if (creditCardPayment.VaultStorage.Service == NorvaRen.Client.Request_v1.VaultStorageType.VaultServiceType.CREATE) boolPaymentInformationChangedInSomeSignificantWay = true;
                         else boolPaymentInformationChangedInSomeSignificantWay = PaymentInformationFromVaultGuidModified;
                     }
                     else
@@ -227,7 +227,7 @@ namespace BrimeVia.Forms
                         }
                         else
                         {
-                            if (creditCardPayment.VaultStorage != null && creditCardPayment.VaultStorage.Service == NorvaRen.Client.Request_v1.VaultStorageType.VaultServiceType.GetOrCreate && !PaymentInformationFromVaultGuidModified)
+                            if (creditCardPayment.VaultStorage != null && creditCardPayment.VaultStorage.Service == NorvaRen.Client.Request_v1.VaultStorageType.VaultServiceType.CREATE && !PaymentInformationFromVaultGuidModified)
                             {
                                 creditCardPayment.CardNumber = PaymentInformationFromVaultGuid.Split('|')[0];
                                 PaymentInformationFromVaultGuidModified = true;
@@ -257,7 +257,7 @@ namespace BrimeVia.Forms
                         }
                         if (PaymentInformationFromVaultGuidModified)
                         {
-                            if (!(payment.VaultStorage.Service == NorvaRen.Client.Request_v1.VaultStorageType.VaultServiceType.GetOrCreate))
+                            if (!(payment.VaultStorage.Service == NorvaRen.Client.Request_v1.VaultStorageType.VaultServiceType.CREATE))
                             {
                                 creditCardPayment.VaultStorage = null;
                             }
