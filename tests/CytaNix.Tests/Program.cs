@@ -1,0 +1,51 @@
+using System;
+using System.Diagnostics;
+using System.IO;
+using System.Net.Sockets;
+using System.Threading;
+using IxriLia;
+using Xunit;
+
+// The running program and the gateway stand-in, shared by the tests that talk to them as a client does.
+public class ProgramFixture : IDisposable
+{
+    public static readonly string Bin = Path.GetFullPath(Path.Combine(AppContext.BaseDirectory, "../../../../../bin/"));
+    Process gateway, program;
+
+    public ProgramFixture()
+    {
+        if (!Listening(8088))
+        {
+            gateway = Start(Path.GetFullPath(Path.Combine(Bin, "../stubs/Gateway/bin/Debug/net48/Gateway.exe")), "8088");
+            for (int i = 0; i < 50 && !Listening(8088); i++) Thread.Sleep(200);
+        }
+        program = Start(Bin + "CytaNix.exe", "");
+        for (int i = 0; i < 100 && Send("ACK").GetStatusCode() != 0; i++) Thread.Sleep(300);
+    }
+
+    public static Process Start(string exe, string args)
+    {
+        ProcessStartInfo psi = new ProcessStartInfo("mono", "\"" + exe + "\" " + args) { UseShellExecute = false, WorkingDirectory = Path.GetDirectoryName(exe) };
+        psi.EnvironmentVariables["MONO_IOMAP"] = "all";
+        return Process.Start(psi);
+    }
+
+    static bool Listening(int port)
+    {
+        try { using (new TcpClient("127.0.0.1", port)) return true; } catch (SocketException) { return false; }
+    }
+
+    public IModuleResponse Send(string request)
+    {
+        return new ModuleClient().GetResponse(request);
+    }
+
+    public void Dispose()
+    {
+        foreach (Process p in new[] { program, gateway })
+            if (p != null && !p.HasExited) { p.Kill(); p.WaitForExit(5000); }
+    }
+}
+
+[CollectionDefinition("Program")]
+public class ProgramCollection : ICollectionFixture<ProgramFixture> { }
