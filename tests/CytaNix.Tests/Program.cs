@@ -49,3 +49,42 @@ public class ProgramFixture : IDisposable
 
 [CollectionDefinition("Program")]
 public class ProgramCollection : ICollectionFixture<ProgramFixture> { }
+
+// Reaches the screens' controls and answers their message boxes, for the tests that drive a screen
+// in this process.
+public static class Ui
+{
+    public static T Get<T>(object o, string name)
+    {
+        for (Type t = o.GetType(); t != null; t = t.BaseType)
+        {
+            var f = t.GetField(name, System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Public);
+            if (f != null) return (T)f.GetValue(o);
+            var p = t.GetProperty(name, System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Public | System.Reflection.BindingFlags.DeclaredOnly);
+            if (p != null) return (T)p.GetValue(o);
+        }
+        throw new MissingMemberException(o.GetType().Name, name);
+    }
+
+    // Runs the action; every message box it shows is answered with the given result, and its
+    // text is returned, one entry a box.
+    public static System.Collections.Generic.List<string> Answer(System.Windows.Forms.DialogResult answer, Action action)
+    {
+        var texts = new System.Collections.Generic.List<string>();
+        var timer = new System.Windows.Forms.Timer { Interval = 100 };
+        timer.Tick += delegate
+        {
+            foreach (System.Windows.Forms.Form f in System.Windows.Forms.Application.OpenForms)
+                if (f.GetType().FullName.Contains("MessageBox") && f.Visible)
+                {
+                    var field = f.GetType().GetField("msgbox_text", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic);
+                    texts.Add(field != null ? (string)field.GetValue(f) : f.Text);
+                    f.DialogResult = answer;
+                    break;
+                }
+        };
+        timer.Start();
+        try { action(); } finally { timer.Stop(); timer.Dispose(); }
+        return texts;
+    }
+}
