@@ -410,6 +410,9 @@ namespace BrimeVia.BaseForms.TransactionForms
             btnCancel.Text = "Cancel";
             btnCancel.Location = new Point(595, 455);
             btnCancel.Click += new EventHandler(btnCancel_Click);
+            // The button images are blank placeholders, so a colour behind them keeps the text readable.
+            btnNext.BackColor = btnSubmit.BackColor = Color.SteelBlue;
+            btnBack.BackColor = btnCancel.BackColor = Color.Gainsboro;
 
             panelBrowser.Name = "panelBrowser";
             panelBrowser.Location = new Point(230, 8);
