@@ -71,7 +71,7 @@ namespace BrimeVia.Forms
 
             btnSubmit.Enabled = false;
 
-            // Columns are added in the order that CreateCells in MultiplePayments_Load fills
+            // Columns are added in the order that Rows.Add in MultiplePayments_Load fills
             // positionally: Select, Reference, TransactionTypeID, TransactionType, Amount,
             // Payment, Remove, TransactionID. Inserting or moving a column shifts every value
             // after it.
@@ -122,10 +122,9 @@ namespace BrimeVia.Forms
             {
                 foreach (Request_v1.PaymentType payment in ClientRequest.Payments)
                 {
-                    DataGridViewRow row = new DataGridViewRow();
                     // The Select cell starts as false rather than null, so the bool cast in
                     // GridView_CellContentClick holds for every row.
-                    row.CreateCells(GridView,
+                    GridView.Rows.Add(
                         false,
                         payment.TransactionBase.Reference1,
                         payment.TransactionBase.TransactionType,
@@ -134,8 +133,6 @@ namespace BrimeVia.Forms
                         "",
                         "Remove",
                         payment.TransactionBase.TransactionID);
-
-                    GridView.Rows.Add(row);
 
                 }
             }
@@ -250,7 +247,7 @@ namespace BrimeVia.Forms
         {
             // A cancel is reported only while no response exists, so a result already returned by
             // a wizard is not overwritten.
-            if (XMLResponse == null)
+            if (String.IsNullOrEmpty(XMLResponse))
             {
                 OnXMLProcessed(XMLResponseResult.Cancelled, "USER CANCELLED");
             }
@@ -304,6 +301,7 @@ namespace BrimeVia.Forms
                             sale.AllowLiveTransactionProcessing = false;
                             sale.ShowCaptureDevicePromptOnLoad = ShowCaptureDevicePromptOnLoad;
                             sale.DefaultCountryCode = DefaultCountryCode;
+                            sale.TransactionProcessed += new d_XMLResponseEventHandler(t_TransactionProcessed);
                             sale.ShowDialog();
                             // The wizard's response and result are kept on this form after its
                             // dialog closes.
@@ -321,6 +319,7 @@ namespace BrimeVia.Forms
                             auth.AllowLiveTransactionProcessing = false;
                             auth.ShowCaptureDevicePromptOnLoad = ShowCaptureDevicePromptOnLoad;
                             auth.DefaultCountryCode = DefaultCountryCode;
+                            auth.TransactionProcessed += new d_XMLResponseEventHandler(t_TransactionProcessed);
                             auth.ShowDialog();
 
                             XMLResponse = auth.XMLResponse;
@@ -337,6 +336,7 @@ namespace BrimeVia.Forms
                             cBR.AllowLiveTransactionProcessing = false;
                             cBR.ShowCaptureDevicePromptOnLoad = ShowCaptureDevicePromptOnLoad;
                             cBR.DefaultCountryCode = DefaultCountryCode;
+                            cBR.TransactionProcessed += new d_XMLResponseEventHandler(t_TransactionProcessed);
                             cBR.ShowDialog();
 
                             XMLResponse = cBR.XMLResponse;
@@ -356,6 +356,7 @@ namespace BrimeVia.Forms
                             force.AllowLiveTransactionProcessing = false;
                             force.ShowCaptureDevicePromptOnLoad = ShowCaptureDevicePromptOnLoad;
                             force.DefaultCountryCode = DefaultCountryCode;
+                            force.TransactionProcessed += new d_XMLResponseEventHandler(t_TransactionProcessed);
                             force.ShowDialog();
 
                             XMLResponse = force.XMLResponse;
@@ -372,6 +373,7 @@ namespace BrimeVia.Forms
                             cred.AllowLiveTransactionProcessing = false;
                             cred.ShowCaptureDevicePromptOnLoad = ShowCaptureDevicePromptOnLoad;
                             cred.DefaultCountryCode = DefaultCountryCode;
+                            cred.TransactionProcessed += new d_XMLResponseEventHandler(t_TransactionProcessed);
                             cred.ShowDialog();
 
                             XMLResponse = cred.XMLResponse;
@@ -388,6 +390,7 @@ namespace BrimeVia.Forms
                             forcedCred.AllowLiveTransactionProcessing = false;
                             forcedCred.ShowCaptureDevicePromptOnLoad = ShowCaptureDevicePromptOnLoad;
                             forcedCred.DefaultCountryCode = DefaultCountryCode;
+                            forcedCred.TransactionProcessed += new d_XMLResponseEventHandler(t_TransactionProcessed);
                             forcedCred.ShowDialog();
 
                             XMLResponse = forcedCred.XMLResponse;
