@@ -426,7 +426,7 @@ namespace BrimeVia.BaseForms.TransactionForms
             }
 
             // validate transaction amount
-            if (_totalAmount <= 0)
+            if (_totalAmount <= 0 && !ClientRequestHasMultiplePayments)
             {
                 errorMessage += "Total Must be Greater than 0" + Environment.NewLine;
             }
