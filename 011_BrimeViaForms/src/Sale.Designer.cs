@@ -287,7 +287,7 @@ namespace BrimeVia.Forms
             {
                 if (!ddlBillingStates.LoadStatesForGivenCountryCode(ddlBillingCountry.SelectedValue.ToString()))
                 {
-                    ddlBillingStates.LoadStatesForGivenCountryCode(((DataRowView)ddlBillingCountry.SelectedValue).Row.ItemArray[1].ToString());
+                    ddlBillingStates.LoadStatesForGivenCountryCode(((DataRowView)ddlBillingCountry.SelectedItem).Row.ItemArray[1].ToString());
                 }
             }
         }

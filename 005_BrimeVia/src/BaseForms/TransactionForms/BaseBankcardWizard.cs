@@ -984,7 +984,7 @@ namespace BrimeVia.BaseForms.TransactionForms
                 {
                     //if there are no states in our list with the given abbreviation,
                     //try running it by the country code.
-                    ddlBillingStates.LoadStatesForGivenCountryCode(((System.Data.DataRowView)(ddlBillingCountry.SelectedValue)).Row.ItemArray[1].ToString());
+                    ddlBillingStates.LoadStatesForGivenCountryCode(((System.Data.DataRowView)(ddlBillingCountry.SelectedItem)).Row.ItemArray[1].ToString());
                 }
             }
         }
