@@ -109,14 +109,14 @@ namespace BrimeVia
                 if (value) // if true, disable refresh timer, check for updates, restart
                 {
                     timerForAppUpdate.Stop();
-                    checkForUpdatesToolStripMenuItem.Enabled = false;
-                    restartApplicationToolStripMenuItem.Enabled = false;
+                    checkForUpdatesToolStripMenuItem1.Enabled = false;
+                    restartApplicationToolStripMenuItem1.Enabled = false;
                 }
                 else // if false, enable refresh timer, check for updates, restart
                 {
                     timerForAppUpdate.Start();
-                    checkForUpdatesToolStripMenuItem.Enabled = true;
-                    restartApplicationToolStripMenuItem.Enabled = true;
+                    checkForUpdatesToolStripMenuItem1.Enabled = true;
+                    restartApplicationToolStripMenuItem1.Enabled = true;
                 }
             }
         }

@@ -7,8 +7,8 @@
 //
 // Response codes (Response_v1.ResponseType):
 //   ResponseIndicator "A" approved                        ResponseCode "000000"
-//   ResponseIndicator "E" declined, the message says why  ResponseCode "000001"
-//   ResponseIndicator "X" error, not performed (bad or unknown reference, malformed)  ResponseCode "000002"
+//   ResponseIndicator "E" declined, the message says why (also an unknown reference)  ResponseCode "000001"
+//   ResponseIndicator "X" error, not performed (voided or settled reference, malformed)  ResponseCode "000002"
 //   ResponseIndicator "N" the batch had nothing to settle (batch not found)           ResponseCode "000003"
 //   VanResponse_v1.ServerResponse.ResponseCode 0 = request handled, 1 = the VanRequest_v1 XML did not parse.
 //   Approvals carry AVSResult "Y" and CVVResult "M"; a billing ZipCode "99999" gives AVSResult "N" and a
@@ -172,7 +172,7 @@ static class Gateway
         {
             orig = txs.FirstOrDefault(x => x.Mid == m && x.Ref == tb.VANReference);
             if (orig == null || orig.Status != "APPROVED" || (type == 4 && orig.Batch != null))
-                return Fail(pr, "X", orig == null ? "VANReference not found" : orig.Batch != null ? "Transaction already settled" : "Transaction was voided");
+                return Fail(pr, orig == null ? "E" : "X", orig == null ? "DECLINED: VANReference not found" : orig.Batch != null ? "Transaction already settled" : "Transaction was voided");
             card = orig.Card;
             exp = orig.Exp;
             if (type != 4 && tb.Amount <= 0) why = "Invalid amount";

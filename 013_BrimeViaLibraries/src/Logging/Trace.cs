@@ -4,7 +4,7 @@ using System.IO;
 namespace BrimeVia.Libraries.Logging
 {
     /// <summary>
-    /// Performs tracing of messages to a brimevia.log file in the app directory
+    /// Performs tracing of messages to a BrimeVia.log file in the app directory
     /// </summary>
     public static class Trace
     {
@@ -12,7 +12,7 @@ namespace BrimeVia.Libraries.Logging
         /// The path is the base directory plus the file name with no separator added, so it relies
         /// on BaseDirectory ending in a separator.
         /// </summary>
-        private static string f_writePath = AppDomain.CurrentDomain.BaseDirectory + "brimevia.log";
+        private static string f_writePath = AppDomain.CurrentDomain.BaseDirectory + "BrimeVia.log";
 
         /// <summary>
         /// Off by default; Write does nothing until a caller sets this to true.
@@ -20,7 +20,7 @@ namespace BrimeVia.Libraries.Logging
         public static bool ShouldTrace = false;
 
         /// <summary>
-        /// Writes the given message to the brimevia.log file
+        /// Writes the given message to the BrimeVia.log file
         /// </summary>
         /// <param name="message">The message to log</param>
         public static void Write(string message)
