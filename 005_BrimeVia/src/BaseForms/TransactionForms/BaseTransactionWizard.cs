@@ -104,22 +104,41 @@ namespace BrimeVia.BaseForms.TransactionForms
             string guid;
             Request_v1.MerchantType merchant = (ClientRequest.VaultOperation != null) ? ClientRequest.VaultOperation.Merchant : ClientRequest.Payments[0].Merchant;
 
-            try
-            {
-                if (ClientRequestHasVaultGuid(out guid))
-                {
-                    f_PaymentInformationFromVaultGuid = Transactions.GetVaultData(merchant.MerchantID, merchant.MerchantKey, guid) ?? "";
-                }
+            bool hasGuid = ClientRequestHasVaultGuid(out guid);
 
-                if (RequiresTransactionDataDownload)
-                {
-                    TransactionDataFromStorage = Transactions.GetTransactionDataByReference(merchant.MerchantID, merchant.MerchantKey, ClientRequest.Payments[0].TransactionBase.VANReference);
-                }
-            }
-            catch (Exception ex)
+            RunInBackground(delegate()
             {
-                RemoteDataLoadFailed = true;
-                BrimeVia.Libraries.Logging.Trace.Write("Remote data load failed: " + ex.Message);
+                try
+                {
+                    if (hasGuid)
+                    {
+                        f_PaymentInformationFromVaultGuid = Transactions.GetVaultData(merchant.MerchantID, merchant.MerchantKey, guid) ?? "";
+                    }
+
+                    if (RequiresTransactionDataDownload)
+                    {
+                        TransactionDataFromStorage = Transactions.GetTransactionDataByReference(merchant.MerchantID, merchant.MerchantKey, ClientRequest.Payments[0].TransactionBase.VANReference);
+                    }
+                }
+                catch (Exception ex)
+                {
+                    RemoteDataLoadFailed = true;
+                    BrimeVia.Libraries.Logging.Trace.Write("Remote data load failed: " + ex.Message);
+                }
+            });
+        }
+
+        /// <summary>
+        /// Runs a gateway call on a worker thread; a screen keeps handling its messages meanwhile,
+        /// so the call never waits on the screen's own thread.
+        /// </summary>
+        private void RunInBackground(ThreadStart work)
+        {
+            Thread worker = new Thread(work);
+            worker.Start();
+            while (!worker.Join(50))
+            {
+                if (UIRequired) Application.DoEvents();
             }
         }
 
@@ -224,7 +243,7 @@ namespace BrimeVia.BaseForms.TransactionForms
             string reply = null;
             Exception error = null;
 
-            Thread worker = new Thread(delegate()
+            ThreadStart work = delegate()
             {
                 try
                 {
@@ -241,14 +260,10 @@ namespace BrimeVia.BaseForms.TransactionForms
                 {
                     error = ex;
                 }
-            });
+            };
 
             SetBusy(true);
-            worker.Start();
-            while (!worker.Join(50))
-            {
-                if (UIRequired) Application.DoEvents();
-            }
+            RunInBackground(work);
             SetBusy(false);
 
             if (error != null)
