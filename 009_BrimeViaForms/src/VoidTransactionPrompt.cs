@@ -75,11 +75,27 @@ namespace BrimeVia.Forms
                 TransactionBase = new Request_v1.TransactionBaseType { TransactionID = p.TransactionResponse.TransactionID, TransactionType = "4", Reference1 = p.TransactionResponse.Reference1, Amount = p.TransactionResponse.Amount, VANReference = p.TransactionResponse.VANReference }
             }).ToArray();
 
-            using (BrimeVia.Libraries.wsVan.wsVan wsVan = new BrimeVia.Libraries.wsVan.wsVan())
+            // The call runs off this dialog's thread, which keeps handling its messages meanwhile.
+            string reply = null;
+            Exception error = null;
+            System.Threading.Thread worker = new System.Threading.Thread(delegate()
             {
-                string reply = HttpUtility.UrlDecode(wsVan.ProcessRequest(voids.ToXml()));
-                if (VoidProcessed != null) VoidProcessed(XMLResponseResult.XMLRequestVoided, reply);
-            }
+                try
+                {
+                    using (BrimeVia.Libraries.wsVan.wsVan wsVan = new BrimeVia.Libraries.wsVan.wsVan())
+                    {
+                        reply = HttpUtility.UrlDecode(wsVan.ProcessRequest(voids.ToXml()));
+                    }
+                }
+                catch (Exception ex)
+                {
+                    error = ex;
+                }
+            });
+            worker.Start();
+            while (!worker.Join(50)) Application.DoEvents();
+            if (error != null) throw error;
+            if (VoidProcessed != null) VoidProcessed(XMLResponseResult.XMLRequestVoided, reply);
             Close();
         }
     }
