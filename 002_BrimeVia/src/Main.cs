@@ -1009,12 +1009,14 @@ namespace BrimeVia
                     i = 1;
                 }
 
-                systemTrayIcon.Icon = animationIconDictionary[i];
+                // The tray icon is changed on the form's own thread: under Mono, drawing it from this
+                // thread corrupts memory.
+                Invoke((MethodInvoker)delegate { systemTrayIcon.Icon = animationIconDictionary[i]; });
                 i++;
                 Thread.Sleep(100);
             } while (!StopSystemTrayIconAnimation);
 
-            systemTrayIcon.Icon = Properties.Resources.BrimeVia;
+            Invoke((MethodInvoker)delegate { systemTrayIcon.Icon = Properties.Resources.BrimeVia; });
         }
 
 

@@ -543,6 +543,10 @@ namespace BrimeVia.Forms
             catch
             {
             }
+
+            // The prompt gave this pool thread a Windows Forms context; it is cleared, or the
+            // pool's later work would post to a thread whose message loop has ended.
+            System.Threading.SynchronizationContext.SetSynchronizationContext(null);
         }
 
         /// <summary>

@@ -66,7 +66,6 @@ static class Gateway
             }
             byte[] b = Encoding.UTF8.GetBytes(reply);
             c.Response.ContentType = "text/xml; charset=utf-8";
-            c.Response.KeepAlive = false;
             c.Response.ContentLength64 = b.Length;
             c.Response.OutputStream.Write(b, 0, b.Length);
             c.Response.Close();
