@@ -1,9 +1,9 @@
 using System;
 using System.Collections.Generic;
 using System.Linq;
-using System.Web;
 using System.Windows.Forms;
 using BrimeVia.BaseForms;
+using BrimeVia.BaseForms.TransactionForms;
 using BrimeVia.Libraries;
 using NorvaRen.Client;
 using NorvaRen.VAN;
@@ -77,23 +77,7 @@ namespace BrimeVia.Forms
 
             // The call runs off this dialog's thread, which keeps handling its messages meanwhile.
             string reply = null;
-            Exception error = null;
-            System.Threading.Thread worker = new System.Threading.Thread(delegate()
-            {
-                try
-                {
-                    using (BrimeVia.Libraries.wsVan.wsVan wsVan = new BrimeVia.Libraries.wsVan.wsVan())
-                    {
-                        reply = HttpUtility.UrlDecode(wsVan.ProcessRequest(voids.ToXml()));
-                    }
-                }
-                catch (Exception ex)
-                {
-                    error = ex;
-                }
-            });
-            worker.Start();
-            while (!worker.Join(50)) Application.DoEvents();
+            Exception error = BaseTransactionWizard.RunInBackground(delegate() { reply = BaseTransactionWizard.SendToGateway(voids); }, true);
             if (error != null) throw error;
             if (VoidProcessed != null) VoidProcessed(XMLResponseResult.XMLRequestVoided, reply);
             Close();

@@ -106,39 +106,61 @@ namespace BrimeVia.BaseForms.TransactionForms
 
             bool hasGuid = ClientRequestHasVaultGuid(out guid);
 
-            RunInBackground(delegate()
+            Exception error = RunInBackground(delegate()
             {
-                try
+                if (hasGuid)
                 {
-                    if (hasGuid)
-                    {
-                        f_PaymentInformationFromVaultGuid = Transactions.GetVaultData(merchant.MerchantID, merchant.MerchantKey, guid) ?? "";
-                    }
+                    f_PaymentInformationFromVaultGuid = Transactions.GetVaultData(merchant.MerchantID, merchant.MerchantKey, guid) ?? "";
+                }
 
-                    if (RequiresTransactionDataDownload)
-                    {
-                        TransactionDataFromStorage = Transactions.GetTransactionDataByReference(merchant.MerchantID, merchant.MerchantKey, ClientRequest.Payments[0].TransactionBase.VANReference);
-                    }
-                }
-                catch (Exception ex)
+                if (RequiresTransactionDataDownload)
                 {
-                    RemoteDataLoadFailed = true;
-                    BrimeVia.Libraries.Logging.Trace.Write("Remote data load failed: " + ex.Message);
+                    TransactionDataFromStorage = Transactions.GetTransactionDataByReference(merchant.MerchantID, merchant.MerchantKey, ClientRequest.Payments[0].TransactionBase.VANReference);
                 }
-            });
+            }, UIRequired);
+
+            if (error != null)
+            {
+                RemoteDataLoadFailed = true;
+                BrimeVia.Libraries.Logging.Trace.Write("Remote data load failed: " + error.Message);
+            }
         }
 
         /// <summary>
-        /// Runs a gateway call on a worker thread; a screen keeps handling its messages meanwhile,
-        /// so the call never waits on the screen's own thread.
+        /// Runs the work on a worker thread and returns what it threw, if anything. With
+        /// pumpMessages the calling screen keeps handling its messages meanwhile, so a gateway call
+        /// never waits on the screen's own thread.
         /// </summary>
-        private void RunInBackground(ThreadStart work)
+        internal static Exception RunInBackground(ThreadStart work, bool pumpMessages)
         {
-            Thread worker = new Thread(work);
+            Exception error = null;
+            Thread worker = new Thread(delegate()
+            {
+                try
+                {
+                    work();
+                }
+                catch (Exception ex)
+                {
+                    error = ex;
+                }
+            });
             worker.Start();
             while (!worker.Join(50))
             {
-                if (UIRequired) Application.DoEvents();
+                if (pumpMessages) Application.DoEvents();
+            }
+            return error;
+        }
+
+        /// <summary>
+        /// Sends a request to the gateway and returns its reply, URL-decoded.
+        /// </summary>
+        internal static string SendToGateway(VanRequest_v1 request)
+        {
+            using (BrimeVia.Libraries.wsVan.wsVan ws = new BrimeVia.Libraries.wsVan.wsVan())
+            {
+                return HttpUtility.UrlDecode(ws.ProcessRequest(request.ToXml()));
             }
         }
 
@@ -241,29 +263,16 @@ namespace BrimeVia.BaseForms.TransactionForms
         public void SubmitTransactionRequest()
         {
             string reply = null;
-            Exception error = null;
-
-            ThreadStart work = delegate()
-            {
-                try
-                {
-                    CreateVANRequestObject();
-                    if (AllowLiveTransactionProcessing && VANRequest != null)
-                    {
-                        using (BrimeVia.Libraries.wsVan.wsVan ws = new BrimeVia.Libraries.wsVan.wsVan())
-                        {
-                            reply = HttpUtility.UrlDecode(ws.ProcessRequest(VANRequest.ToXml()));
-                        }
-                    }
-                }
-                catch (Exception ex)
-                {
-                    error = ex;
-                }
-            };
 
             SetBusy(true);
-            RunInBackground(work);
+            Exception error = RunInBackground(delegate()
+            {
+                CreateVANRequestObject();
+                if (AllowLiveTransactionProcessing && VANRequest != null)
+                {
+                    reply = SendToGateway(VANRequest);
+                }
+            }, UIRequired);
             SetBusy(false);
 
             if (error != null)
