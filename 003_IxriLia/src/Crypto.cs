@@ -97,7 +97,7 @@ namespace IxriLia
                 sResult = System.Text.Encoding.Default.GetString(byResult, 0, nResult);
             }
             catch (Exception) {
-                sResult = null;
+                throw;
             }
             finally {
                 cs.Close();

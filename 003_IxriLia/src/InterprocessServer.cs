@@ -42,6 +42,7 @@ namespace IxriLia
         internal static MessageHandler _handler;
         private Exception _ex;
         private IntPtr _hwnd = IntPtr.Zero;
+        private IntPtr _taggedHwnd = IntPtr.Zero;
 
         public InterprocessServer()
         {
@@ -61,6 +62,7 @@ namespace IxriLia
             {
                 throw new Exception("Could not setup application identifier.");
             }
+            _taggedHwnd = hwnd;
         }
 
         /// <summary>
@@ -87,6 +89,7 @@ namespace IxriLia
                 return (3);
             }
 
+            _hwnd = IntPtr.Zero;
             GetRunningInstance();
             if (_hwnd != IntPtr.Zero)
             {
@@ -105,7 +108,7 @@ namespace IxriLia
 
             IDictionary properties = new Hashtable();
             properties["portName"] = portName + Environment.UserDomainName + Environment.UserName;
-            properties["authorizedGroup"] = "Everyone";
+            properties["authorizedGroup"] = System.Security.Principal.WindowsIdentity.GetCurrent().Name;
             properties["exclusiveAddressUse"] = false;
 
             try
@@ -117,16 +120,20 @@ namespace IxriLia
             {
                 _channel = null;
                 _ex = ex;
+                Stop();
                 return(4);
             }
 
             try
             {
-                RemotingConfiguration.RegisterWellKnownServiceType(typeof (InterprocessCommunication), objectUri, WellKnownObjectMode.SingleCall);
+                // A start after Stop finds the service still registered; only the channel went.
+                if (!Array.Exists(RemotingConfiguration.GetRegisteredWellKnownServiceTypes(), delegate(WellKnownServiceTypeEntry e) { return e.ObjectUri == objectUri; }))
+                    RemotingConfiguration.RegisterWellKnownServiceType(typeof (InterprocessCommunication), objectUri, WellKnownObjectMode.SingleCall);
             }
             catch (Exception ex)
             {
                 _ex = ex;
+                Stop();
                 return(5);
             }
 
@@ -134,7 +141,7 @@ namespace IxriLia
         }
 
         /// <summary>
-        /// Function shuts down the interprocess communication server.
+        /// Function shuts down the interprocess communication server and removes the window's tag.
         /// </summary>
         public void Stop()
         {
@@ -143,6 +150,8 @@ namespace IxriLia
             }
 
             _channel = null;
+            Win32.RemoveProp(_taggedHwnd, "TORDALOR-Exchange-" + Environment.UserDomainName + Environment.UserName);
+            _taggedHwnd = IntPtr.Zero;
         }
 
         int WindowEnumProc(IntPtr hWnd, int lParam)

@@ -79,7 +79,7 @@ namespace IxriLia
         /// <returns>Response text length.</returns>
         public int GetResponseLength()
         {
-            return (_responseText.Length);
+            return (_responseText == null ? 0 : _responseText.Length);
         }
     }
 }

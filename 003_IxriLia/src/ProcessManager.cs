@@ -55,7 +55,8 @@ namespace IxriLia
         /// <summary>
         /// Function starts the program executable.
         /// </summary>
-        public void Start()
+        /// <returns>True when the program was started.</returns>
+        public bool Start()
         {
             if (File.Exists(_path))
             {
@@ -63,12 +64,15 @@ namespace IxriLia
                 {
                     ProcessStartInfo startInfo = new ProcessStartInfo(_path);
                     Process.Start(startInfo);
+                    return (true);
                 }
                 catch (Exception)
                 {
                     ;
                 }
             }
+
+            return (false);
         }
     }
 }

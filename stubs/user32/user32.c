@@ -1,4 +1,4 @@
-/* Stands in for Windows user32's SetProp, GetProp and EnumWindows (IxriLia's Win32 class) under Mono,
+/* Stands in for Windows user32's SetProp, GetProp, RemoveProp and EnumWindows (IxriLia's Win32 class) under Mono,
    where a window handle is an X11 window id: a property lives on the X window, so it dies with it. */
 #include <stdint.h>
 #include <X11/Xlib.h>
@@ -45,4 +45,13 @@ int EnumWindows(int (*cb)(intptr_t, int), int l)
     go = walk(DefaultRootWindow(dpy), cb, l);
     END;
     return go;
+}
+
+intptr_t RemoveProp(Window w, const char *tag)
+{
+    intptr_t v = GetProp(w, tag);
+    BEGIN;
+    XDeleteProperty(dpy, w, XInternAtom(dpy, tag, False));
+    END;
+    return v;
 }
