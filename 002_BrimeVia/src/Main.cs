@@ -351,9 +351,10 @@ namespace BrimeVia
 
             // Blocks the caller until HandleClientRequest sets the event, so the client's reply
             // and result code only go back once the transaction thread has written both into sr.
-            // The response is written to sr.msg, a copy held by the request, so the value returned
+            // The response is written to sr.msg, the caller's own Message, and the value returned
             // here comes from sr.ret.
             sr.evt.WaitOne();
+            sr.evt.Close();
 
             Trace.Write("Request processed");
 
@@ -533,7 +534,9 @@ namespace BrimeVia
                 }
             }
 
-            string tempDeviceName = captureDevices[i.ToString()];
+            // An id with no installed device gives no device.
+            string tempDeviceName = null;
+            captureDevices.TryGetValue(i.ToString(), out tempDeviceName);
             ret = LoadCaptureDevice(tempDeviceName);
 
             return ret;
@@ -660,6 +663,7 @@ namespace BrimeVia
                             {
                                 Trace.Write("Non UI request, processing in background");
                                 // start animating
+                                StopSystemTrayIconAnimation = false;
                                 MethodInvoker minvoker = new MethodInvoker(AnimateSystemTrayIcon);
                                 minvoker.BeginInvoke(null, null);
                             }
@@ -851,6 +855,7 @@ namespace BrimeVia
                     else if (r.Batch != null || r.RecurringStatusQueries != null || r.TransactionStatusQueries != null || r.VaultAccount != null || r.AccountQuery != null) // else pass through to the gateway
                     {
                         // start animating
+                        StopSystemTrayIconAnimation = false;
                         MethodInvoker minvoker = new MethodInvoker(AnimateSystemTrayIcon);
                         minvoker.BeginInvoke(null, null);
 
@@ -862,9 +867,6 @@ namespace BrimeVia
                         }
                     }
                 }
-
-                // stop animating
-                StopSystemTrayIconAnimation = true;
 
                 resp = resp.Trim();
 
@@ -897,6 +899,9 @@ namespace BrimeVia
 
                 Trace.Write(ex.ToString());
             }
+
+            // stop animating
+            StopSystemTrayIconAnimation = true;
 
             // pass back return code and XML
             sr.ret = ret;
@@ -948,6 +953,7 @@ namespace BrimeVia
                     {
                         Trace.Write("ApplicationApplication.IsNetworkDeployed = true.");
                         Trace.Write("Current Version: " + CurrentApplicationDeployment.CurrentVersion.ToString());
+                        StopSystemTrayIconAnimation = false;
                         MethodInvoker minvoker = new MethodInvoker(AnimateSystemTrayIcon);
                         minvoker.BeginInvoke(null, null);
 
@@ -989,9 +995,8 @@ namespace BrimeVia
             // lookups match exactly.
             float i = 1;
             Dictionary<float, System.Drawing.Icon> animationIconDictionary = new Dictionary<float, System.Drawing.Icon>();
-            // Clearing the flag at the start means a start right after a stop animates again. A
-            // stop request must come after this line to end the loop.
-            StopSystemTrayIconAnimation = false;
+            // The caller clears the flag before it starts this, so a stop that comes before the
+            // loop begins still ends it.
 
             animationIconDictionary.Add(1, Properties.Resources.Icon_Progress_16x16_01);
             animationIconDictionary.Add(2, Properties.Resources.Icon_Progress_16x16_02);
@@ -1000,8 +1005,7 @@ namespace BrimeVia
             animationIconDictionary.Add(5, Properties.Resources.Icon_Progress_16x16_05);
             animationIconDictionary.Add(6, Properties.Resources.Icon_Progress_16x16_06);
             // Cycles the six progress frames every 100 ms until StopSystemTrayIconAnimation is
-            // set. The loop runs on a thread-pool thread through BeginInvoke, so a stop set before
-            // the loop first clears the flag is lost.
+            // set. The loop runs on a thread-pool thread through BeginInvoke.
             do
             {
                 if (i > 6)
@@ -1204,6 +1208,16 @@ namespace BrimeVia
 
             StopSystemTrayIconAnimation = true;
 
+            // A failed or cancelled download ends the cycle with nothing to restart for.
+            if (e.Error != null || e.Cancelled)
+            {
+                Trace.Write("Update download failed or was cancelled.");
+                ApplicationUpdateInProgress = false;
+                inUpdateApplication = false;
+                timerForAppUpdate.Start();
+                return;
+            }
+
             Trace.Write("Will prompt about download complete and ask for restart.");
             if (MessageBox.Show("The latest CytaNix update has been downloaded. " + Environment.NewLine + "This program needs to be restarted in order for changes to take effect." + Environment.NewLine + "Would you like to restart now?", "CytaNix Update Downloaded", MessageBoxButtons.YesNo) == DialogResult.Yes)
             {
@@ -1219,8 +1233,10 @@ namespace BrimeVia
             {
                 Trace.Write("User clicked NO.  Setting ApplicationUpdatePending flag to true.");
                 // Declining the restart marks the update as pending. Later manual checks only ask
-                // for a restart instead of downloading again. inUpdateApplication stays true.
+                // for a restart instead of downloading again. inUpdateApplication stays true; the
+                // download is over, so requests and Exit are allowed again.
                 ApplicationUpdatePending = true;
+                ApplicationUpdateInProgress = false;
                 Trace.Write("InUpdateApplication left as TRUE.");
                 inUpdateApplication = true;
                 Trace.Write("Cancel UpdateAsync.");
