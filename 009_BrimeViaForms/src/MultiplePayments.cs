@@ -199,6 +199,8 @@ namespace BrimeVia.Forms
                             List<VanRequest_v1.CreditCardPaymentType> listCreditcard = VANRequest.CreditCardPayments.ToList();
                             listCreditcard.RemoveAt(crdPmt);
                             VANRequest.CreditCardPayments = listCreditcard.ToArray();
+                            // Submit is allowed only while at least one card payment is left.
+                            btnSubmit.Enabled = VANRequest.CreditCardPayments.Length > 0;
                         }
                     }
 
@@ -528,6 +530,7 @@ namespace BrimeVia.Forms
                 }
 
                 VanResponse_v1 response = VanResponse_v1.FromXml(XMLResponse);
+                LastXMLResponseResult = BaseTransactionWizard.GetXMLResponseResult(response);
                 using (VoidTransactionPrompt voidPrompt = new VoidTransactionPrompt(response, VANRequest, ClientRequest))
                 {
                     // The void prompt opens only when it reports that some transactions may need
@@ -540,8 +543,10 @@ namespace BrimeVia.Forms
                     }
                 }
             }
-            catch
+            catch (Exception ex)
             {
+                BrimeVia.Libraries.Logging.Trace.Write("Request failed: " + ex.ToString());
+                OnXMLProcessed(XMLResponseResult.XMLRequestNonResponsive, "NO RESPONSE FROM GATEWAY");
             }
 
             // The prompt gave this pool thread a Windows Forms context; it is cleared, or the
@@ -555,7 +560,7 @@ namespace BrimeVia.Forms
         /// </summary>
         void voidPrompt_VoidProcessed(XMLResponseResult result, string response)
         {
-            XMLResponse = response;
+            OnXMLProcessed(result, response);
         }
 
         protected void ProcessTransactionEnded(IAsyncResult ar)
@@ -578,8 +583,9 @@ namespace BrimeVia.Forms
         private void UpdateUIAfterTransaction()
         {
             ProgressBar.Visible = false;
-            // Reports Approved with whichever response was stored last, then closes the form.
-            OnXMLProcessed(XMLResponseResult.Approved, XMLResponse);
+            // Reports the gateway's outcome (or the void's, or the failure) with its response, then
+            // closes the form.
+            OnXMLProcessed(LastXMLResponseResult, XMLResponse);
             Close();
         }
     }

@@ -287,8 +287,8 @@ namespace BrimeVia.Forms {
             int status = 0;
             String invalidFields = "";
 
-            //1st check Card number Mod10 Luhn check
-            string cardNumberStripped = StripInvalidCharsFromCardNumber(txtCardNumber.Text);
+            //1st check Card number Mod10 Luhn check, on the number that will be sent (a masked box sends the stored one)
+            string cardNumberStripped = StripInvalidCharsFromCardNumber(_CarnumberEnabled ? txtCardNumber.Text : _originalUnMasked);
             int temp;
             if (Mod10(cardNumberStripped) == false) {
                 invalidFields += "Card number is not valid" + Environment.NewLine;
