@@ -82,6 +82,23 @@ public class ClientTests
     }
 
     [Fact]
+    public void ServerStartsAgainAndBadDataFails()
+    {
+        Assert.Equal(0, new ModuleResponse().GetResponseLength());
+        Type crypto = typeof(ModuleClient).Assembly.GetType("IxriLia.Crypto");
+        object sealedAck = crypto.GetMethod("Encrypt").Invoke(null, new object[] { 0, "a", 1, "ACK" });
+        Assert.IsType<System.Security.Cryptography.CryptographicException>(Assert.Throws<TargetInvocationException>(() => crypto.GetMethod("Decrypt").Invoke(null, new object[] { 0, "b", 1, sealedAck })).InnerException);
+        // On a display of its own: a start whose channel fails, then a start, a stop and a start again.
+        var psi = new ProcessStartInfo("xvfb-run", "-a mono " + Path.GetDirectoryName(typeof(object).Assembly.Location) + "/csharp.exe -r:IxriLia.dll -r:System.Windows.Forms.dll")
+        { UseShellExecute = false, RedirectStandardInput = true, RedirectStandardOutput = true, WorkingDirectory = ProgramFixture.Bin };
+        var p = Process.Start(psi);
+        p.StandardInput.WriteLine("var f = new System.Windows.Forms.Form(); var s = new IxriLia.InterprocessServer(); IxriLia.InterprocessServer.MessageHandler h = delegate(ref IxriLia.InterprocessServer.Message m) { return 0; };");
+        p.StandardInput.WriteLine("print(s.Start(f.Handle, \"/no/such/dir/X\", \"Module\", h) + \" \" + s.Start(f.Handle, \"X\", \"Module\", h)); s.Stop(); print(s.Start(f.Handle, \"X\", \"Module\", h));");
+        p.StandardInput.Close();
+        Assert.Equal("4 0\n0", p.StandardOutput.ReadToEnd().Trim());
+    }
+
+    [Fact]
     public void AppProfileIsCachedADayAndRetried()
     {
         // The capture devices beside this process too.
@@ -106,6 +123,9 @@ public class ClientTests
                 Assert.Equal("CA", load("DEMO", down)[2]);
                 Main.ApplicationCacheItem.GetItem("DEMO").f_timeLoaded -= TimeSpan.FromHours(24).Ticks;
                 Assert.Equal("US", load("DEMO", down)[2]);
+                // A device id with no installed device gives no device; the other settings still apply.
+                Main.ApplicationCacheItem.AddItem("NODEVICE", new Main.ApplicationCacheItem { f_profile = new NorvaRen.VAN.VanResponse_v1.ApplicationProfileResposeType { Settings = "device_id=9&default_country=CA" }, f_timeLoaded = DateTime.Now.Ticks });
+                Assert.True((string)load("NODEVICE", down)[2] == "CA" && m.CurrentCaptureDevice == null);
                 // Once the user has set settings, the profile sets no device or auto-swipe.
                 m.UserSettingsSetByUser = true;
                 m.CurrentCaptureDevice = null;
@@ -136,7 +156,7 @@ public class ClientTests
     [Fact]
     public void PassThroughBatchAndQueries()
     {
-        string rec = Reply(0, Pay(1, "", Vault, "<Recurring><Interval>1</Interval><StartDate>01/01/27</StartDate></Recurring>")).PaymentResponses[0].RecurringResponse.RecurringID;
+        string rec = Reply(0, Pay(1, "", Vault, "<Recurring><Interval>1</Interval><TimesToProcess>12</TimesToProcess><StartDate>01/01/27</StartDate></Recurring>")).PaymentResponses[0].RecurringResponse.RecurringID;
         string batch = Req("<Batch>" + Merchant + "</Batch>");
         var b = Reply(0, batch).BatchResponse;
         Assert.Equal((1, 10.0), (b.Count, b.Net));

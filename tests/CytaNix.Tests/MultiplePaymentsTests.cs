@@ -91,6 +91,9 @@ public class MultiplePaymentsTests
             Assert.Empty(g.CustomSelectedRows);
             Assert.Equal(Color.White, g.Rows[1].Cells[1].Style.BackColor);
             Assert.True(Btn(mp, "btnSubmit").Enabled);
+            // With every collected payment removed there is nothing to submit.
+            Ui.Answer(DialogResult.Yes, () => { Click(mp, "Remove", 1); Click(mp, "Remove", 0); });
+            Assert.False(Btn(mp, "btnSubmit").Enabled);
 
             Btn(mp, "btnCancel").PerformClick();
             Assert.Equal("USER CANCELLED", mp.XMLResponse);
@@ -129,9 +132,23 @@ public class MultiplePaymentsTests
         t.Start();
         Submit(mp);
         t.Dispose();
+        Assert.Equal(XMLResponseResult.XMLRequestVoided, mp.LastXMLResponseResult);
         var voids = VanResponse_v1.FromXml(mp.XMLResponse).Response.PaymentResponses;
         Assert.Equal(new[] { "A", "A" }, voids.Select(p => p.Response.ResponseIndicator));
         Assert.Equal(new[] { 10.0, 20.0 }, voids.Select(p => p.TransactionResponse.Amount));
+    }
+
+    [Fact]
+    public void AGatewayThatDoesNotAnswerIsNoResponse()
+    {
+        var mp = Open();
+        Click(mp, "Select", 0);
+        Capture(mp);
+        var ws = (System.Configuration.ApplicationSettingsBase)typeof(MultiplePayments).Assembly.GetType("BrimeVia.Libraries.Properties.Settings").GetProperty("Default").GetValue(null);
+        string url = (string)ws["BrimeVia_Libraries_wsVan_wsVan"];
+        ws["BrimeVia_Libraries_wsVan_wsVan"] = "http://127.0.0.1:1/";
+        try { Submit(mp); } finally { ws["BrimeVia_Libraries_wsVan_wsVan"] = url; }
+        Assert.Equal((XMLResponseResult.XMLRequestNonResponsive, "NO RESPONSE FROM GATEWAY"), (mp.LastXMLResponseResult, mp.XMLResponse));
     }
 
     [Fact]

@@ -140,6 +140,13 @@ public class ScreenTests
         Assert.Equal(XMLResponseResult.Approved, f.LastXMLResponseResult);
         Assert.Equal("4111111111111111|03" + NextYear, BrimeVia.Libraries.Transactions.GetVaultData("123456", "KEY123", guid));
 
+        // A create on a stored card shows it masked; a new expiry alone is checked and sent with the stored number.
+        f = Vault("CREATE", guid);
+        Assert.Equal("XXXX-XXXX-XXXX-1111", C(f, "txtCardNumber").Text);
+        Ui.Get<ComboBox>(f, "ddlExpirationMonth").SelectedItem = "05";
+        Assert.Equal("", Click(f, "btnSubmit"));
+        Assert.Equal("4111111111111111|05" + NextYear, BrimeVia.Libraries.Transactions.GetVaultData("123456", "KEY123", Regex.Match(f.XMLResponse, "<GUID>(.+?)</GUID>").Groups[1].Value));
+
         f = Vault("RETRIEVE", guid);
         Assert.Equal("4111111111111111", C(f, "txtCardNumber").Text);
         Assert.False(C(f, "btnSubmit").Visible);
