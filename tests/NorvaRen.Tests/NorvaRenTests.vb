@@ -7,6 +7,8 @@ Public Class NorvaRenTests
     Const E = "</PaymentType></Payments></Request_v1>", Url = "<Postback><HttpsUrl>http://x.com</HttpsUrl></Postback>"
     Const Sale11 = H & "11</TransactionType><Amount>10.00</Amount></TransactionBase>" & E
     Const Sale1 = H & "1</TransactionType><Amount>10.00</Amount></TransactionBase><VaultStorage><GUID>A1B2C3D4</GUID></VaultStorage>" & E
+    Const L3 = "</TransactionType><Amount>1</Amount><VANReference>R</VANReference></TransactionBase><Level3><DestinationZipCode>1</DestinationZipCode><DestinationCountryCode>1</DestinationCountryCode><VATNumber>1</VATNumber><NationalTaxAmount>-1</NationalTaxAmount><VATInvoiceNumber>1</VATInvoiceNumber><LineItems><Level3LineItemType><CommodityCode>1</CommodityCode><Description>1</Description><ProductCode>1</ProductCode><Quantity>1</Quantity><UnitOfMeasure>1</UnitOfMeasure><UnitCost>1</UnitCost><TaxTypeApplied>1</TaxTypeApplied><DiscountIndicator>1</DiscountIndicator><NetGrossIndicator>1</NetGrossIndicator><DebitCreditIndicator>1</DebitCreditIndicator></Level3LineItemType></LineItems></Level3><Recurring><Interval>1</Interval><StartDate>01/01/20</StartDate></Recurring><VaultStorage><GUID>G</GUID></VaultStorage>" & E
+    Const X3 = "Request_v1.Payments[0].Level3.NationalTaxAmount,Request_v1.Payments[0].Level3.LineItems[0].AlternateTaxIdentifier", XR = X3 & ",Request_v1.Payments[0].Recurring.TimesToProcess"
 
     <Fact>
     Public Sub RequestRoundTripKeepsItsParts()
@@ -43,6 +45,7 @@ Public Class NorvaRenTests
     <InlineData(H & "11</TransactionType></TransactionBase>" & Url & "</PaymentType></Payments><VaultOperation/></Request_v1>", "Request_v1.Payments,Request_v1.VaultOperation")>
     <InlineData(H & "11</TransactionType></TransactionBase><Customer><Address><City>a;b</City></Address></Customer>" & Url & E,
         "Request_v1.Payments[0].Customer.Address.City,Request_v1.Payments[0].Postback.HttpsUrl")>
+    <InlineData(H & "1" & L3, XR)> <InlineData(H & "11" & L3, XR)> <InlineData(H & "15" & L3, XR)> <InlineData(H & "3" & L3, X3)> <InlineData(H & "16" & L3, X3)>
     Public Sub IsValidListsFailingFields(xml As String, expected As String)
         Dim fields = "old"
         Assert.Equal(expected = "", Request_v1.FromXml(xml).IsValid(fields))

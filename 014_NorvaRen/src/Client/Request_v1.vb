@@ -228,21 +228,21 @@ Public Class Request_v1
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "DestinationZipCode", True, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "DiscountAmount", False, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "DutyAmount", False, fieldList)
-                                    Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "NationalTax", False, fieldList)
+                                    Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "NationalTaxAmount", False, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "ShippingAmount", False, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "VATInvoiceNumber", True, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "VATNumber", True, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "VATTaxRate", False, fieldList)
                                     ' LineItems may be absent. When present, each item needs
-                                    ' CommodityCode, Description, ProductCode, TaxTypeApplied and
-                                    ' UnitOfMeasure. It also needs DiscountIndicator,
-                                    ' NetGrossIndicator and DebitCreditIndicator, each exactly one
-                                    ' character, a positive Quantity and a positive UnitCost. Its
-                                    ' optional amounts are accepted at zero and reported when
-                                    ' negative.
+                                    ' AlternateTaxIdentifier, CommodityCode, Description,
+                                    ' ProductCode, TaxTypeApplied and UnitOfMeasure. It also needs
+                                    ' DiscountIndicator, NetGrossIndicator and DebitCreditIndicator,
+                                    ' each exactly one character, a positive Quantity and a
+                                    ' positive UnitCost. Its optional amounts are accepted at zero
+                                    ' and reported when negative.
                                     If (Payments(i).Level3.LineItems IsNot Nothing) Then
                                         For j = 0 To Payments(i).Level3.LineItems.Length - 1
-                                            Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "AlternativeTaxIdentifier", True, fieldList)
+                                            Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "AlternateTaxIdentifier", True, fieldList)
                                             Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "CommodityCode", True, fieldList)
                                             Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "DebitCreditIndicator", True, fieldList)
                                             Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "Description", True, fieldList)
@@ -262,8 +262,8 @@ Public Class Request_v1
                                     End If
                                 End If
                                 ' Recurring is optional. When it is present, Interval must be
-                                ' above zero and StartDate must pass IsDate. Amount and DayOfMonth
-                                ' are checked only when non-zero.
+                                ' above zero, TimesToProcess -1 or above and StartDate must pass
+                                ' IsDate. Amount and DayOfMonth are checked only when non-zero.
                                 If (Payments(i).Recurring IsNot Nothing) Then
                                     Payments(i).Recurring.IsValid("Request_v1.Payments[" & i & "].Recurring", "Amount", False, fieldList)
                                     Payments(i).Recurring.IsValid("Request_v1.Payments[" & i & "].Recurring", "DayOfMonth", False, fieldList)
@@ -271,7 +271,7 @@ Public Class Request_v1
                                     Payments(i).Recurring.IsValid("Request_v1.Payments[" & i & "].Recurring", "NonBusinessDay", True, fieldList)
                                     Payments(i).Recurring.IsValid("Request_v1.Payments[" & i & "].Recurring", "Schedule", True, fieldList)
                                     Payments(i).Recurring.IsValid("Request_v1.Payments[" & i & "].Recurring", "StartDate", True, fieldList)
-                                    Payments(i).Recurring.IsValid("Request_v1.Payments[" & i & "].Recurring", "TimeToprocess", True, fieldList)
+                                    Payments(i).Recurring.IsValid("Request_v1.Payments[" & i & "].Recurring", "TimesToProcess", True, fieldList)
                                 End If
                                 ' Postback is optional, but once it is present its HttpsUrl is
                                 ' required, up to 1024 characters.
@@ -337,14 +337,14 @@ Public Class Request_v1
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "DestinationZipCode", True, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "DiscountAmount", False, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "DutyAmount", False, fieldList)
-                                    Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "NationalTax", False, fieldList)
+                                    Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "NationalTaxAmount", False, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "ShippingAmount", False, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "VATInvoiceNumber", True, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "VATNumber", True, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "VATTaxRate", False, fieldList)
                                     If (Payments(i).Level3.LineItems IsNot Nothing) Then
                                         For j = 0 To Payments(i).Level3.LineItems.Length - 1
-                                            Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "AlternativeTaxIdentifier", True, fieldList)
+                                            Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "AlternateTaxIdentifier", True, fieldList)
                                             Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "CommodityCode", True, fieldList)
                                             Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "DebitCreditIndicator", True, fieldList)
                                             Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "Description", True, fieldList)
@@ -370,7 +370,7 @@ Public Class Request_v1
                                     Payments(i).Recurring.IsValid("Request_v1.Payments[" & i & "].Recurring", "NonBusinessDay", True, fieldList)
                                     Payments(i).Recurring.IsValid("Request_v1.Payments[" & i & "].Recurring", "Schedule", True, fieldList)
                                     Payments(i).Recurring.IsValid("Request_v1.Payments[" & i & "].Recurring", "StartDate", True, fieldList)
-                                    Payments(i).Recurring.IsValid("Request_v1.Payments[" & i & "].Recurring", "TimeToprocess", True, fieldList)
+                                    Payments(i).Recurring.IsValid("Request_v1.Payments[" & i & "].Recurring", "TimesToProcess", True, fieldList)
                                 End If
                                 If (Payments(i).Postback IsNot Nothing) Then
                                     Payments(i).Postback.IsValid("Request_v1.Payments[" & i & "].Postback", "HttpsUrl", True, fieldList)
@@ -436,14 +436,14 @@ Public Class Request_v1
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "DestinationZipCode", True, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "DiscountAmount", False, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "DutyAmount", False, fieldList)
-                                    Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "NationalTax", False, fieldList)
+                                    Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "NationalTaxAmount", False, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "ShippingAmount", False, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "VATInvoiceNumber", True, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "VATNumber", True, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "VATTaxRate", False, fieldList)
                                     If (Payments(i).Level3.LineItems IsNot Nothing) Then
                                         For j = 0 To Payments(i).Level3.LineItems.Length - 1
-                                            Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "AlternativeTaxIdentifier", True, fieldList)
+                                            Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "AlternateTaxIdentifier", True, fieldList)
                                             Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "CommodityCode", True, fieldList)
                                             Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "DebitCreditIndicator", True, fieldList)
                                             Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "Description", True, fieldList)
@@ -469,7 +469,7 @@ Public Class Request_v1
                                     Payments(i).Recurring.IsValid("Request_v1.Payments[" & i & "].Recurring", "NonBusinessDay", True, fieldList)
                                     Payments(i).Recurring.IsValid("Request_v1.Payments[" & i & "].Recurring", "Schedule", True, fieldList)
                                     Payments(i).Recurring.IsValid("Request_v1.Payments[" & i & "].Recurring", "StartDate", True, fieldList)
-                                    Payments(i).Recurring.IsValid("Request_v1.Payments[" & i & "].Recurring", "TimeToprocess", True, fieldList)
+                                    Payments(i).Recurring.IsValid("Request_v1.Payments[" & i & "].Recurring", "TimesToProcess", True, fieldList)
                                 End If
                                 If (Payments(i).Postback IsNot Nothing) Then
                                     Payments(i).Postback.IsValid("Request_v1.Payments[" & i & "].Postback", "HttpsUrl", True, fieldList)
@@ -513,14 +513,14 @@ Public Class Request_v1
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "DestinationZipCode", True, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "DiscountAmount", False, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "DutyAmount", False, fieldList)
-                                    Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "NationalTax", False, fieldList)
+                                    Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "NationalTaxAmount", False, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "ShippingAmount", False, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "VATInvoiceNumber", True, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "VATNumber", True, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "VATTaxRate", False, fieldList)
                                     If (Payments(i).Level3.LineItems IsNot Nothing) Then
                                         For j = 0 To Payments(i).Level3.LineItems.Length - 1
-                                            Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "AlternativeTaxIdentifier", True, fieldList)
+                                            Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "AlternateTaxIdentifier", True, fieldList)
                                             Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "CommodityCode", True, fieldList)
                                             Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "DebitCreditIndicator", True, fieldList)
                                             Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "Description", True, fieldList)
@@ -582,14 +582,14 @@ Public Class Request_v1
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "DestinationZipCode", True, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "DiscountAmount", False, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "DutyAmount", False, fieldList)
-                                    Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "NationalTax", False, fieldList)
+                                    Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "NationalTaxAmount", False, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "ShippingAmount", False, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "VATInvoiceNumber", True, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "VATNumber", True, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "VATTaxRate", False, fieldList)
                                     If (Payments(i).Level3.LineItems IsNot Nothing) Then
                                         For j = 0 To Payments(i).Level3.LineItems.Length - 1
-                                            Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "AlternativeTaxIdentifier", True, fieldList)
+                                            Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "AlternateTaxIdentifier", True, fieldList)
                                             Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "CommodityCode", True, fieldList)
                                             Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "DebitCreditIndicator", True, fieldList)
                                             Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "Description", True, fieldList)
