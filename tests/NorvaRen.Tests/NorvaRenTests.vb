@@ -46,6 +46,7 @@ Public Class NorvaRenTests
     <InlineData(H & "11</TransactionType></TransactionBase><Customer><Address><City>a;b</City></Address></Customer>" & Url & E,
         "Request_v1.Payments[0].Customer.Address.City,Request_v1.Payments[0].Postback.HttpsUrl")>
     <InlineData(H & "1" & L3, XR)> <InlineData(H & "11" & L3, XR)> <InlineData(H & "15" & L3, XR)> <InlineData(H & "3" & L3, X3)> <InlineData(H & "16" & L3, X3)>
+    <InlineData("<Request_v1><Application><ApplicationID>A</ApplicationID></Application><Payments><PaymentType><TransactionBase><TransactionID>T</TransactionID></TransactionBase>" & E, "Request_v1.Payments[0].TransactionType")>
     Public Sub IsValidListsFailingFields(xml As String, expected As String)
         Dim fields = "old"
         Assert.Equal(expected = "", Request_v1.FromXml(xml).IsValid(fields))

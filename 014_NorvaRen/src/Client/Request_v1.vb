@@ -154,15 +154,17 @@ Public Class Request_v1
                     ' payment.
                     Payments(i).IsValid("Request_v1.Payments[" & i & "]", "TransactionBase", True, fieldList)
                     If (Payments(i).TransactionBase IsNot Nothing) Then
-                        ' TransactionID is required for every payment, whatever its type.
+                        ' TransactionID and TransactionType are required for every payment,
+                        ' whatever its type.
                         Payments(i).TransactionBase.IsValid("Request_v1.Payments[" & i & "]", "TransactionID", True, fieldList)
+                        Payments(i).TransactionBase.IsValid("Request_v1.Payments[" & i & "]", "TransactionType", True, fieldList)
                         ' The type code is left-padded to two characters, so "1" selects the "01"
-                        ' branch while "15" stays as it is. A code that is longer than two
-                        ' characters, or that matches no Case, gets only the TransactionID check
-                        ' above. Each branch holds its own copy of the shared Customer, Merchant,
-                        ' Level2, Level3, Recurring, Postback and ShippingRecipient checks, so a
-                        ' rule change has to be repeated in every branch that should follow it.
-                        Select Case Payments(i).TransactionBase.TransactionType.PadLeft(2, "0")
+                        ' branch while "15" stays as it is; a missing code counts as empty. A code
+                        ' that matches no Case gets only the two checks above. Each branch holds
+                        ' its own copy of the shared Customer, Merchant, Level2, Level3,
+                        ' Recurring, Postback and ShippingRecipient checks, so a rule change has
+                        ' to be repeated in every branch that should follow it.
+                        Select Case (Payments(i).TransactionBase.TransactionType & "").PadLeft(2, "0")
                             ' Types 01 and 02 require Merchant credentials, a VaultStorage with a
                             ' GUID, and a positive Amount. Customer, Level2, Level3, Recurring,
                             ' Postback and ShippingRecipient are checked only for the parts
@@ -674,8 +676,8 @@ Public Class Request_v1
                                     Payments(i).VaultStorage.IsValid("Request_v1.Payments[" & i & "].VaultStorage", "Service", True, fieldList)
                                     Payments(i).VaultStorage.IsValid("Request_v1.Payments[" & i & "].VaultStorage", "GUID", True, fieldList)
                                 End If
-                            ' Any other code is accepted with only TransactionID checked, and
-                            ' nothing in the payment is changed.
+                            ' Any other code gets only the TransactionID and TransactionType
+                            ' checks, and nothing in the payment is changed.
                             Case Else
                         End Select
 
