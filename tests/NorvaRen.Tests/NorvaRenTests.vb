@@ -77,6 +77,14 @@ Public Class NorvaRenTests
     End Sub
 
     <Fact>
+    Public Sub OptionalAndRequiredChecksTestTheirOwnField()
+        Dim f = "", l As New Request_v1.Level3LineItemType With {.Description = "d"}
+        Assert.Equal(New Boolean() {True, False, True}, New Boolean() {l.IsValid("L", "ProductCode", False, f),
+            New Request_v1.RecurringType With {.TimesToProcess = -5}.IsValid("R", "TimesToProcess", False, f), New Request_v1.BatchType With {.Count = 5}.IsValid("B", "Count", True, f)})
+        Assert.Equal("R.TimesToProcess", f)
+    End Sub
+
+    <Fact>
     Public Sub CreditCardPaymentCopiesNineMembersAndVanXmlRoundTrips()
         Dim p = Request_v1.FromXml(Sale1).Payments(0)
         p.Customer = New Request_v1.PersonType : p.ShippingRecipient = New Request_v1.PersonType : p.Level2 = New Request_v1.Level2Type

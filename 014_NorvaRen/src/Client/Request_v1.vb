@@ -1422,7 +1422,7 @@ Public Class Request_v1
                     If (required) Then
                         If (Not IsAlphaNumeric(ProductCode, 1, 12)) Then validationErrors.Add(nodeName & ".ProductCode")
                     Else
-                        If (Description IsNot Nothing) Then
+                        If (ProductCode IsNot Nothing) Then
                             If (Not IsAlphaNumeric(ProductCode, 0, 12)) Then validationErrors.Add(nodeName & ".ProductCode")
                         End If
                     End If
@@ -1618,7 +1618,7 @@ Public Class Request_v1
                         If (TimesToProcess < -1) Then validationErrors.Add(nodeName & ".TimesToProcess")
                     Else
                         If (TimesToProcess <> -2) Then
-                            If (Interval < -1) Then validationErrors.Add(nodeName & ".TimesToProcess")
+                            If (TimesToProcess < -1) Then validationErrors.Add(nodeName & ".TimesToProcess")
                         End If
                     End If
                 Case Else
@@ -1738,7 +1738,7 @@ Public Class Request_v1
                     End If
                 Case "Count"
                     If (required) Then
-                        If (Count >= -1) Then validationErrors.Add(nodeName & ".Count")
+                        If (Count < -1) Then validationErrors.Add(nodeName & ".Count")
                     Else
                         If (Not Count = 0) Then
                             If (Count < -1) Then validationErrors.Add(nodeName & ".Count")
