@@ -44,9 +44,9 @@ Public Class Validation
                                     ByVal max As Integer) As Boolean
 
         If data Is Nothing Then Return False
-        ' After the scheme, only letters, digits and the characters . / ? & are allowed. The
-        ' scheme is matched case-insensitively.
-        Dim expr As String = "^[Hh][Tt][Tt][Pp][Ss]://[a-zA-Z0-9\.\/\?\&]+$"
+        ' After the scheme, only letters, digits and the characters . / ? & - : = are allowed.
+        ' The scheme is matched case-insensitively.
+        Dim expr As String = "^[Hh][Tt][Tt][Pp][Ss]://[a-zA-Z0-9\.\/\?\&\-\:\=]+$"
         If Not Regex.IsMatch(data, expr) Then Return False
         ' The length limits count the whole string, including the scheme.
         If data.Length < min Or data.Length > max Then Return False

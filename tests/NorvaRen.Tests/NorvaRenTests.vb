@@ -59,7 +59,8 @@ Public Class NorvaRenTests
     <InlineData("N", "1,2-3", 1, 12, True)> <InlineData("N", "12a", 1, 12, False)> <InlineData("N", "1234567890123", 1, 12, False)>
     <InlineData("P", "(555) 123-4567 x9", 1, 20, True)> <InlineData("P", "555+1", 1, 20, False)>
     <InlineData("S", "HtTpS://a.com/p?x&y", 1, 1024, True)> <InlineData("S", "http://a.com", 1, 1024, False)>
-    <InlineData("S", "https://a.com/p=1", 1, 1024, False)> <InlineData("S", "https://a.com", 1, 12, False)>
+    <InlineData("S", "https://a.com/p=1", 1, 1024, True)> <InlineData("S", "https://my-shop.com/p", 1, 1024, True)>
+    <InlineData("S", "https://a.com:8443/p", 1, 1024, True)> <InlineData("S", "https://a.com/p?x=1&y=2", 1, 1024, True)> <InlineData("S", "https://a.com", 1, 12, False)>
     <InlineData("D", "99/99/99", 0, 0, True)> <InlineData("D", "1/31/1999", 0, 0, False)>
     <InlineData("E", "a.b+c@x-y.com", 1, 50, True)> <InlineData("E", "a@b.museum", 1, 50, False)> <InlineData("E", "abc@d.com", 1, 8, False)>
     Public Sub ValidationRules(kind As String, data As String, min As Integer, max As Integer, ok As Boolean)
