@@ -7,6 +7,8 @@ Public Class NorvaRenTests
     Const E = "</PaymentType></Payments></Request_v1>", Url = "<Postback><HttpsUrl>http://x.com</HttpsUrl></Postback>"
     Const Sale11 = H & "11</TransactionType><Amount>10.00</Amount></TransactionBase>" & E
     Const Sale1 = H & "1</TransactionType><Amount>10.00</Amount></TransactionBase><VaultStorage><GUID>A1B2C3D4</GUID></VaultStorage>" & E
+    Const L3 = "</TransactionType><Amount>1</Amount><VANReference>R</VANReference></TransactionBase><Level3><DestinationZipCode>1</DestinationZipCode><DestinationCountryCode>1</DestinationCountryCode><VATNumber>1</VATNumber><NationalTaxAmount>-1</NationalTaxAmount><VATInvoiceNumber>1</VATInvoiceNumber><LineItems><Level3LineItemType><CommodityCode>1</CommodityCode><Description>1</Description><ProductCode>1</ProductCode><Quantity>1</Quantity><UnitOfMeasure>1</UnitOfMeasure><UnitCost>1</UnitCost><TaxTypeApplied>1</TaxTypeApplied><DiscountIndicator>1</DiscountIndicator><NetGrossIndicator>1</NetGrossIndicator><DebitCreditIndicator>1</DebitCreditIndicator></Level3LineItemType></LineItems></Level3><Recurring><Interval>1</Interval><StartDate>01/01/20</StartDate></Recurring><VaultStorage><GUID>G</GUID></VaultStorage>" & E
+    Const X3 = "Request_v1.Payments[0].Level3.NationalTaxAmount,Request_v1.Payments[0].Level3.LineItems[0].AlternateTaxIdentifier", XR = X3 & ",Request_v1.Payments[0].Recurring.TimesToProcess"
 
     <Fact>
     Public Sub RequestRoundTripKeepsItsParts()
@@ -43,6 +45,8 @@ Public Class NorvaRenTests
     <InlineData(H & "11</TransactionType></TransactionBase>" & Url & "</PaymentType></Payments><VaultOperation/></Request_v1>", "Request_v1.Payments,Request_v1.VaultOperation")>
     <InlineData(H & "11</TransactionType></TransactionBase><Customer><Address><City>a;b</City></Address></Customer>" & Url & E,
         "Request_v1.Payments[0].Customer.Address.City,Request_v1.Payments[0].Postback.HttpsUrl")>
+    <InlineData(H & "1" & L3, XR)> <InlineData(H & "11" & L3, XR)> <InlineData(H & "15" & L3, XR)> <InlineData(H & "3" & L3, X3)> <InlineData(H & "16" & L3, X3)>
+    <InlineData("<Request_v1><Application><ApplicationID>A</ApplicationID></Application><Payments><PaymentType><TransactionBase><TransactionID>T</TransactionID></TransactionBase>" & E, "Request_v1.Payments[0].TransactionType")>
     Public Sub IsValidListsFailingFields(xml As String, expected As String)
         Dim fields = "old"
         Assert.Equal(expected = "", Request_v1.FromXml(xml).IsValid(fields))
@@ -55,7 +59,8 @@ Public Class NorvaRenTests
     <InlineData("N", "1,2-3", 1, 12, True)> <InlineData("N", "12a", 1, 12, False)> <InlineData("N", "1234567890123", 1, 12, False)>
     <InlineData("P", "(555) 123-4567 x9", 1, 20, True)> <InlineData("P", "555+1", 1, 20, False)>
     <InlineData("S", "HtTpS://a.com/p?x&y", 1, 1024, True)> <InlineData("S", "http://a.com", 1, 1024, False)>
-    <InlineData("S", "https://a.com/p=1", 1, 1024, False)> <InlineData("S", "https://a.com", 1, 12, False)>
+    <InlineData("S", "https://a.com/p=1", 1, 1024, True)> <InlineData("S", "https://my-shop.com/p", 1, 1024, True)>
+    <InlineData("S", "https://a.com:8443/p", 1, 1024, True)> <InlineData("S", "https://a.com/p?x=1&y=2", 1, 1024, True)> <InlineData("S", "https://a.com", 1, 12, False)>
     <InlineData("D", "99/99/99", 0, 0, True)> <InlineData("D", "1/31/1999", 0, 0, False)>
     <InlineData("E", "a.b+c@x-y.com", 1, 50, True)> <InlineData("E", "a@b.museum", 1, 50, False)> <InlineData("E", "abc@d.com", 1, 8, False)>
     Public Sub ValidationRules(kind As String, data As String, min As Integer, max As Integer, ok As Boolean)
@@ -70,6 +75,14 @@ Public Class NorvaRenTests
         End Select
         Assert.Equal(ok, got)
         If data = "" Then Assert.False(Validation.IsAlphaNumeric(Nothing, 0, 5) Or Validation.IsNumeric(Nothing, 0, 5) Or Validation.IsPhone(Nothing, 0, 5) Or Validation.IsSslUrl(Nothing, 0, 5) Or Validation.IsDate(Nothing) Or Validation.IsEmailAddr(Nothing, 0, 5))
+    End Sub
+
+    <Fact>
+    Public Sub OptionalAndRequiredChecksTestTheirOwnField()
+        Dim f = "", l As New Request_v1.Level3LineItemType With {.Description = "d"}
+        Assert.Equal(New Boolean() {True, False, True}, New Boolean() {l.IsValid("L", "ProductCode", False, f),
+            New Request_v1.RecurringType With {.TimesToProcess = -5}.IsValid("R", "TimesToProcess", False, f), New Request_v1.BatchType With {.Count = 5}.IsValid("B", "Count", True, f)})
+        Assert.Equal("R.TimesToProcess", f)
     End Sub
 
     <Fact>

@@ -154,15 +154,17 @@ Public Class Request_v1
                     ' payment.
                     Payments(i).IsValid("Request_v1.Payments[" & i & "]", "TransactionBase", True, fieldList)
                     If (Payments(i).TransactionBase IsNot Nothing) Then
-                        ' TransactionID is required for every payment, whatever its type.
+                        ' TransactionID and TransactionType are required for every payment,
+                        ' whatever its type.
                         Payments(i).TransactionBase.IsValid("Request_v1.Payments[" & i & "]", "TransactionID", True, fieldList)
+                        Payments(i).TransactionBase.IsValid("Request_v1.Payments[" & i & "]", "TransactionType", True, fieldList)
                         ' The type code is left-padded to two characters, so "1" selects the "01"
-                        ' branch while "15" stays as it is. A code that is longer than two
-                        ' characters, or that matches no Case, gets only the TransactionID check
-                        ' above. Each branch holds its own copy of the shared Customer, Merchant,
-                        ' Level2, Level3, Recurring, Postback and ShippingRecipient checks, so a
-                        ' rule change has to be repeated in every branch that should follow it.
-                        Select Case Payments(i).TransactionBase.TransactionType.PadLeft(2, "0")
+                        ' branch while "15" stays as it is; a missing code counts as empty. A code
+                        ' that matches no Case gets only the two checks above. Each branch holds
+                        ' its own copy of the shared Customer, Merchant, Level2, Level3,
+                        ' Recurring, Postback and ShippingRecipient checks, so a rule change has
+                        ' to be repeated in every branch that should follow it.
+                        Select Case (Payments(i).TransactionBase.TransactionType & "").PadLeft(2, "0")
                             ' Types 01 and 02 require Merchant credentials, a VaultStorage with a
                             ' GUID, and a positive Amount. Customer, Level2, Level3, Recurring,
                             ' Postback and ShippingRecipient are checked only for the parts
@@ -228,21 +230,21 @@ Public Class Request_v1
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "DestinationZipCode", True, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "DiscountAmount", False, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "DutyAmount", False, fieldList)
-                                    Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "NationalTax", False, fieldList)
+                                    Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "NationalTaxAmount", False, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "ShippingAmount", False, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "VATInvoiceNumber", True, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "VATNumber", True, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "VATTaxRate", False, fieldList)
                                     ' LineItems may be absent. When present, each item needs
-                                    ' CommodityCode, Description, ProductCode, TaxTypeApplied and
-                                    ' UnitOfMeasure. It also needs DiscountIndicator,
-                                    ' NetGrossIndicator and DebitCreditIndicator, each exactly one
-                                    ' character, a positive Quantity and a positive UnitCost. Its
-                                    ' optional amounts are accepted at zero and reported when
-                                    ' negative.
+                                    ' AlternateTaxIdentifier, CommodityCode, Description,
+                                    ' ProductCode, TaxTypeApplied and UnitOfMeasure. It also needs
+                                    ' DiscountIndicator, NetGrossIndicator and DebitCreditIndicator,
+                                    ' each exactly one character, a positive Quantity and a
+                                    ' positive UnitCost. Its optional amounts are accepted at zero
+                                    ' and reported when negative.
                                     If (Payments(i).Level3.LineItems IsNot Nothing) Then
                                         For j = 0 To Payments(i).Level3.LineItems.Length - 1
-                                            Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "AlternativeTaxIdentifier", True, fieldList)
+                                            Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "AlternateTaxIdentifier", True, fieldList)
                                             Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "CommodityCode", True, fieldList)
                                             Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "DebitCreditIndicator", True, fieldList)
                                             Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "Description", True, fieldList)
@@ -262,8 +264,8 @@ Public Class Request_v1
                                     End If
                                 End If
                                 ' Recurring is optional. When it is present, Interval must be
-                                ' above zero and StartDate must pass IsDate. Amount and DayOfMonth
-                                ' are checked only when non-zero.
+                                ' above zero, TimesToProcess -1 or above and StartDate must pass
+                                ' IsDate. Amount and DayOfMonth are checked only when non-zero.
                                 If (Payments(i).Recurring IsNot Nothing) Then
                                     Payments(i).Recurring.IsValid("Request_v1.Payments[" & i & "].Recurring", "Amount", False, fieldList)
                                     Payments(i).Recurring.IsValid("Request_v1.Payments[" & i & "].Recurring", "DayOfMonth", False, fieldList)
@@ -271,7 +273,7 @@ Public Class Request_v1
                                     Payments(i).Recurring.IsValid("Request_v1.Payments[" & i & "].Recurring", "NonBusinessDay", True, fieldList)
                                     Payments(i).Recurring.IsValid("Request_v1.Payments[" & i & "].Recurring", "Schedule", True, fieldList)
                                     Payments(i).Recurring.IsValid("Request_v1.Payments[" & i & "].Recurring", "StartDate", True, fieldList)
-                                    Payments(i).Recurring.IsValid("Request_v1.Payments[" & i & "].Recurring", "TimeToprocess", True, fieldList)
+                                    Payments(i).Recurring.IsValid("Request_v1.Payments[" & i & "].Recurring", "TimesToProcess", True, fieldList)
                                 End If
                                 ' Postback is optional, but once it is present its HttpsUrl is
                                 ' required, up to 1024 characters.
@@ -337,14 +339,14 @@ Public Class Request_v1
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "DestinationZipCode", True, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "DiscountAmount", False, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "DutyAmount", False, fieldList)
-                                    Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "NationalTax", False, fieldList)
+                                    Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "NationalTaxAmount", False, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "ShippingAmount", False, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "VATInvoiceNumber", True, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "VATNumber", True, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "VATTaxRate", False, fieldList)
                                     If (Payments(i).Level3.LineItems IsNot Nothing) Then
                                         For j = 0 To Payments(i).Level3.LineItems.Length - 1
-                                            Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "AlternativeTaxIdentifier", True, fieldList)
+                                            Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "AlternateTaxIdentifier", True, fieldList)
                                             Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "CommodityCode", True, fieldList)
                                             Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "DebitCreditIndicator", True, fieldList)
                                             Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "Description", True, fieldList)
@@ -370,7 +372,7 @@ Public Class Request_v1
                                     Payments(i).Recurring.IsValid("Request_v1.Payments[" & i & "].Recurring", "NonBusinessDay", True, fieldList)
                                     Payments(i).Recurring.IsValid("Request_v1.Payments[" & i & "].Recurring", "Schedule", True, fieldList)
                                     Payments(i).Recurring.IsValid("Request_v1.Payments[" & i & "].Recurring", "StartDate", True, fieldList)
-                                    Payments(i).Recurring.IsValid("Request_v1.Payments[" & i & "].Recurring", "TimeToprocess", True, fieldList)
+                                    Payments(i).Recurring.IsValid("Request_v1.Payments[" & i & "].Recurring", "TimesToProcess", True, fieldList)
                                 End If
                                 If (Payments(i).Postback IsNot Nothing) Then
                                     Payments(i).Postback.IsValid("Request_v1.Payments[" & i & "].Postback", "HttpsUrl", True, fieldList)
@@ -436,14 +438,14 @@ Public Class Request_v1
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "DestinationZipCode", True, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "DiscountAmount", False, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "DutyAmount", False, fieldList)
-                                    Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "NationalTax", False, fieldList)
+                                    Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "NationalTaxAmount", False, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "ShippingAmount", False, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "VATInvoiceNumber", True, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "VATNumber", True, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "VATTaxRate", False, fieldList)
                                     If (Payments(i).Level3.LineItems IsNot Nothing) Then
                                         For j = 0 To Payments(i).Level3.LineItems.Length - 1
-                                            Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "AlternativeTaxIdentifier", True, fieldList)
+                                            Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "AlternateTaxIdentifier", True, fieldList)
                                             Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "CommodityCode", True, fieldList)
                                             Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "DebitCreditIndicator", True, fieldList)
                                             Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "Description", True, fieldList)
@@ -469,7 +471,7 @@ Public Class Request_v1
                                     Payments(i).Recurring.IsValid("Request_v1.Payments[" & i & "].Recurring", "NonBusinessDay", True, fieldList)
                                     Payments(i).Recurring.IsValid("Request_v1.Payments[" & i & "].Recurring", "Schedule", True, fieldList)
                                     Payments(i).Recurring.IsValid("Request_v1.Payments[" & i & "].Recurring", "StartDate", True, fieldList)
-                                    Payments(i).Recurring.IsValid("Request_v1.Payments[" & i & "].Recurring", "TimeToprocess", True, fieldList)
+                                    Payments(i).Recurring.IsValid("Request_v1.Payments[" & i & "].Recurring", "TimesToProcess", True, fieldList)
                                 End If
                                 If (Payments(i).Postback IsNot Nothing) Then
                                     Payments(i).Postback.IsValid("Request_v1.Payments[" & i & "].Postback", "HttpsUrl", True, fieldList)
@@ -513,14 +515,14 @@ Public Class Request_v1
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "DestinationZipCode", True, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "DiscountAmount", False, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "DutyAmount", False, fieldList)
-                                    Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "NationalTax", False, fieldList)
+                                    Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "NationalTaxAmount", False, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "ShippingAmount", False, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "VATInvoiceNumber", True, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "VATNumber", True, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "VATTaxRate", False, fieldList)
                                     If (Payments(i).Level3.LineItems IsNot Nothing) Then
                                         For j = 0 To Payments(i).Level3.LineItems.Length - 1
-                                            Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "AlternativeTaxIdentifier", True, fieldList)
+                                            Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "AlternateTaxIdentifier", True, fieldList)
                                             Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "CommodityCode", True, fieldList)
                                             Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "DebitCreditIndicator", True, fieldList)
                                             Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "Description", True, fieldList)
@@ -582,14 +584,14 @@ Public Class Request_v1
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "DestinationZipCode", True, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "DiscountAmount", False, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "DutyAmount", False, fieldList)
-                                    Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "NationalTax", False, fieldList)
+                                    Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "NationalTaxAmount", False, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "ShippingAmount", False, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "VATInvoiceNumber", True, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "VATNumber", True, fieldList)
                                     Payments(i).Level3.IsValid("Request_v1.Payments[" & i & "].Level3", "VATTaxRate", False, fieldList)
                                     If (Payments(i).Level3.LineItems IsNot Nothing) Then
                                         For j = 0 To Payments(i).Level3.LineItems.Length - 1
-                                            Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "AlternativeTaxIdentifier", True, fieldList)
+                                            Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "AlternateTaxIdentifier", True, fieldList)
                                             Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "CommodityCode", True, fieldList)
                                             Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "DebitCreditIndicator", True, fieldList)
                                             Payments(i).Level3.LineItems(j).IsValid("Request_v1.Payments[" & i & "].Level3.LineItems[" & j & "]", "Description", True, fieldList)
@@ -674,8 +676,8 @@ Public Class Request_v1
                                     Payments(i).VaultStorage.IsValid("Request_v1.Payments[" & i & "].VaultStorage", "Service", True, fieldList)
                                     Payments(i).VaultStorage.IsValid("Request_v1.Payments[" & i & "].VaultStorage", "GUID", True, fieldList)
                                 End If
-                            ' Any other code is accepted with only TransactionID checked, and
-                            ' nothing in the payment is changed.
+                            ' Any other code gets only the TransactionID and TransactionType
+                            ' checks, and nothing in the payment is changed.
                             Case Else
                         End Select
 
@@ -1420,7 +1422,7 @@ Public Class Request_v1
                     If (required) Then
                         If (Not IsAlphaNumeric(ProductCode, 1, 12)) Then validationErrors.Add(nodeName & ".ProductCode")
                     Else
-                        If (Description IsNot Nothing) Then
+                        If (ProductCode IsNot Nothing) Then
                             If (Not IsAlphaNumeric(ProductCode, 0, 12)) Then validationErrors.Add(nodeName & ".ProductCode")
                         End If
                     End If
@@ -1616,7 +1618,7 @@ Public Class Request_v1
                         If (TimesToProcess < -1) Then validationErrors.Add(nodeName & ".TimesToProcess")
                     Else
                         If (TimesToProcess <> -2) Then
-                            If (Interval < -1) Then validationErrors.Add(nodeName & ".TimesToProcess")
+                            If (TimesToProcess < -1) Then validationErrors.Add(nodeName & ".TimesToProcess")
                         End If
                     End If
                 Case Else
@@ -1736,7 +1738,7 @@ Public Class Request_v1
                     End If
                 Case "Count"
                     If (required) Then
-                        If (Count >= -1) Then validationErrors.Add(nodeName & ".Count")
+                        If (Count < -1) Then validationErrors.Add(nodeName & ".Count")
                     Else
                         If (Not Count = 0) Then
                             If (Count < -1) Then validationErrors.Add(nodeName & ".Count")
