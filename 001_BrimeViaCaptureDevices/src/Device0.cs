@@ -89,7 +89,7 @@ namespace BrimeVia.CaptureDevices
 
             // Example Data
             // %B1xxxxxxxxxxxxxxx1^LASTNAME/FIRSTNAME MI^yymm ...
-            if (f_dataCaptured.Contains("%B"))
+            if (f_dataCaptured != null && f_dataCaptured.Contains("%B"))
             {
                 int pos = f_dataCaptured.IndexOf("^");
                 // The substring keeps the trailing "^", so the loop below stops one short to leave
@@ -125,11 +125,12 @@ namespace BrimeVia.CaptureDevices
 
             // Example Data
             // %B1xxxxxxxxxxxxxxx1^LASTNAME/FIRSTNAME MI^yymm ...
-            if (f_dataCaptured.Contains("%B"))
+            if (f_dataCaptured != null && f_dataCaptured.Contains("%B"))
             {
-                // Takes the four characters after the first "=" as the YYMM value.
-                int pos = f_dataCaptured.IndexOf("=");
-                res = f_dataCaptured.Substring(pos + 1, 4);
+                // Takes the four characters after the second "^", track 1's YYMM; empty without it.
+                int pos = f_dataCaptured.IndexOf("^", f_dataCaptured.IndexOf("^") + 1);
+                if (pos >= 0)
+                    res = f_dataCaptured.Substring(pos + 1, 4);
             }
 
             return res;

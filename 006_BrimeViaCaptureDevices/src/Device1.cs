@@ -59,7 +59,7 @@ namespace BrimeVia.CaptureDevices
         public string MaskedCardNumber()
         {
             string ccnumber = string.Empty;
-            if (f_dataCaptured.Contains("%B"))
+            if (f_dataCaptured != null && f_dataCaptured.Contains("%B"))
             {
                 int endOfCCIndex = f_dataCaptured.IndexOf("^");
                 string cardnumber = f_dataCaptured.Substring(0, endOfCCIndex + 1);
@@ -86,11 +86,13 @@ namespace BrimeVia.CaptureDevices
         public string ExpirationDate()
         {
             string ccExpirationDate = string.Empty;
-            // Returns the four characters after the first '='. Without "%B" the result is empty.
-            if (f_dataCaptured.Contains("%B"))
+            // Returns the four characters after the second '^' (track 1's YYMM). Without "%B" or
+            // that '^' the result is empty.
+            if (f_dataCaptured != null && f_dataCaptured.Contains("%B"))
             {
-                int endOfCCIndex = f_dataCaptured.IndexOf("=");
-                ccExpirationDate = f_dataCaptured.Substring(endOfCCIndex + 1, 4);
+                int endOfCCIndex = f_dataCaptured.IndexOf("^", f_dataCaptured.IndexOf("^") + 1);
+                if (endOfCCIndex >= 0)
+                    ccExpirationDate = f_dataCaptured.Substring(endOfCCIndex + 1, 4);
             }
             return ccExpirationDate;
         }

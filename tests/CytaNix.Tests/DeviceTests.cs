@@ -24,7 +24,7 @@ public class DeviceTests
     {
         Directory.CreateDirectory(Dir);
         foreach (string d in Directory.GetFiles(ProgramFixture.Bin + "CaptureDevices", "*.dll"))
-            if (!File.Exists(Dir + Path.GetFileName(d))) File.Copy(d, Dir + Path.GetFileName(d));
+            if (!File.Exists(Dir + Path.GetFileName(d)) || File.GetLastWriteTimeUtc(d) > File.GetLastWriteTimeUtc(Dir + Path.GetFileName(d))) File.Copy(d, Dir + Path.GetFileName(d), true);
     }
 
     // Runs a form's own handler, as its control would.
@@ -110,6 +110,19 @@ public class DeviceTests
         bool locked = true;
         (s, boxes, sent) = Swipe(0, Track.Replace("2709", "2001"), false, true, x => { Click(x); locked = !Open(x); Call(x, "lnkEditPayInfo_LinkClicked", null, null); x.Close(); });
         Assert.True(locked && Open(s) && boxes[0].Contains("Expiration date") && sent == null);
+    }
+
+    // Before any swipe the devices give nothing; a swipe of track 1 alone gives its YYMM.
+    [Fact]
+    public void DevicesReadTrackOneAlone()
+    {
+        foreach (int n in new[] { 0, 1 })
+        {
+            var d = (IDevice)Activator.CreateInstanceFrom(Dir + "BrimeVia.CaptureDevices.Device" + n + ".dll", "BrimeVia.CaptureDevices.Device" + n).Unwrap();
+            Assert.Equal("", d.MaskedCardNumber() + d.ExpirationDate());
+            Call(d, "c_DeviceDataCaptured", Track.Remove(Track.IndexOf(';')));
+            Assert.Equal(("XXXXXXXXXXXX1111", "2709"), (d.MaskedCardNumber(), d.ExpirationDate()));
+        }
     }
 
     [Fact]
