@@ -274,7 +274,15 @@ namespace BrimeVia.Forms
 					{
 						fileInfo = new FileInfo(file);
 
-						captureDevice = LoadCaptureDevice(fileInfo.Name);
+						// A DLL that is no device (no type named after the file) skips only itself.
+						try
+						{
+							captureDevice = LoadCaptureDevice(fileInfo.Name);
+						}
+						catch (Exception)
+						{
+							continue;
+						}
 
 						if (captureDevice != null)
 						{

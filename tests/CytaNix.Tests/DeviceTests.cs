@@ -61,7 +61,14 @@ public class DeviceTests
     [Fact]
     public void SettingsChooseTheDeviceAndKeepIt()
     {
-        Assert.Equal(new object[] { "1", true, true }, Settings("1 - Clear Text Card Reader", true, true));
+        // A DLL that is no device (here a copy of a library) is skipped; the rest still load.
+        File.Copy(typeof(Request_v1).Assembly.Location, Dir + "Support.dll", true);
+        try
+        {
+            Assert.Equal(new object[] { "1", true, true }, Settings("1 - Clear Text Card Reader", true, true));
+            using (var d = new ApplicationSettings()) { d.Show(); Assert.True(Ui.Get<CheckBox>(d, "chkShowCaptureDevicePrompt").Checked); }
+        }
+        finally { File.Delete(Dir + "Support.dll"); }
         Assert.Empty(Settings("0 - Magensa", false, false));
         var s = new ApplicationSettings();
         Assert.Equal(new object[] { "BrimeVia.CaptureDevices.Device1.dll", "1", true, true },
