@@ -108,8 +108,9 @@ public class DeviceTests
     public void SwipeFillsLocksAndSubmits()
     {
         var (s, boxes, sent) = Swipe(1, Track, false, false, Click);
-        Assert.Equal(new object[] { "XXXXXXXXXXXX1111", "09", "27", "DOE/JOHN", false, "Edit" }, new object[] { Ui.Get<TextBox>(s, "txtCardNumber").Text,
-            Ui.Get<ComboBox>(s, "ddlExpirationMonth").SelectedItem, Ui.Get<ComboBox>(s, "ddlExpirationYear").SelectedItem, Ui.Get<TextBox>(s, "txtBillingFirstName").Text, Open(s), Ui.Get<LinkLabel>(s, "lnkEditPayInfo").Text });
+        Assert.Equal(new object[] { "XXXXXXXXXXXX1111", "09", "27", "DOE/JOHN", false, false, "Edit" }, new object[] { Ui.Get<TextBox>(s, "txtCardNumber").Text,
+            Ui.Get<ComboBox>(s, "ddlExpirationMonth").SelectedItem, Ui.Get<ComboBox>(s, "ddlExpirationYear").SelectedItem, Ui.Get<TextBox>(s, "txtBillingFirstName").Text, Open(s),
+            Ui.Get<TextBox>(s, "txtBillingCity").Enabled, Ui.Get<LinkLabel>(s, "lnkEditPayInfo").Text });
         Assert.Contains("<ExternalDevice><Data>" + Track + "</Data><DeviceID>1</DeviceID></ExternalDevice>", string.Concat(sent.Split('\n').Select(l => l.Trim())));
         Assert.Equal(XMLResponseResult.Approved, Swipe(0, Track, false, true, Click).Item1.LastXMLResponseResult);
         Assert.Equal(XMLResponseResult.Declined, Swipe(0, Track.Replace("4111111111111111", "4111111111111112"), false, true, Click).Item1.LastXMLResponseResult);

@@ -991,7 +991,8 @@ namespace BrimeVia.BaseForms.TransactionForms
 
         /// <summary>
         /// Overrides every customer field at once, then reapplies UserGUI so fields the request
-        /// disables or hides stay that way even when Enabled is true.
+        /// disables or hides stay that way even when Enabled is true. After a successful swipe a
+        /// false is kept, so the swiped card's customer fields stay locked.
         /// </summary>
         private void toggleCustomerInformation(bool Enabled)
         {
@@ -1007,7 +1008,8 @@ namespace BrimeVia.BaseForms.TransactionForms
             txtBillingPhone.Enabled = Enabled;
             txtBillingZip.Enabled = Enabled;
             txtBillingFirstName.Enabled = Enabled;
-            UserGUI();
+            if (Enabled || !CardSuccessfullySwiped)
+                UserGUI();
         }
 
         #endregion
