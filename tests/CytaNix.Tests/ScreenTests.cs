@@ -83,6 +83,23 @@ public class ScreenTests
         f.Close();
     }
 
+    // With a comma for the decimal point, the amounts written to the boxes are read back alike.
+    [Fact]
+    public void AmountsFollowTheMachineLocale()
+    {
+        var culture = System.Threading.Thread.CurrentThread.CurrentCulture;
+        System.Threading.Thread.CurrentThread.CurrentCulture = new System.Globalization.CultureInfo("de-DE");
+        try
+        {
+            var f = Open(new Sale(Request_v1.FromXml(Pay(11, "", BillTo))));
+            Set(f, "txtCardNumber", "4111111111111111", "txtShipping", "2,50");
+            Assert.Equal(new[] { "10,00", "12,50" }, new[] { C(f, "txtSubtotal").Text, C(f, "txtTotal").Text });
+            Assert.Equal("", Click(f, "btnNext", "btnSubmit"));
+            Assert.Contains("<Amount>12.5</Amount>", f.XMLResponse);
+        }
+        finally { System.Threading.Thread.CurrentThread.CurrentCulture = culture; }
+    }
+
     [Fact]
     public void CancelGivesUserCanceled()
     {

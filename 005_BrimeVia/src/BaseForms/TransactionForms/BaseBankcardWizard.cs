@@ -568,11 +568,11 @@ namespace BrimeVia.BaseForms.TransactionForms
             double shippingValue = 0;
             double taxValue = 0;
 
-            // Invariant culture means "." is always the decimal point whatever the machine locale;
-            // NumberStyles.Any also accepts currency symbols and thousands separators.
-            double.TryParse(txtTotal.Text, System.Globalization.NumberStyles.Any, NumberFormatInfo.InvariantInfo, out total);
-            double.TryParse(txtShipping.Text, NumberStyles.Any, NumberFormatInfo.InvariantInfo, out shippingValue);
-            double.TryParse(txtTax.Text, NumberStyles.Any, NumberFormatInfo.InvariantInfo, out taxValue);
+            // The machine locale, in which the amounts are written to the boxes, gives the decimal
+            // point; NumberStyles.Any also accepts currency symbols and thousands separators.
+            double.TryParse(txtTotal.Text, System.Globalization.NumberStyles.Any, NumberFormatInfo.CurrentInfo, out total);
+            double.TryParse(txtShipping.Text, NumberStyles.Any, NumberFormatInfo.CurrentInfo, out shippingValue);
+            double.TryParse(txtTax.Text, NumberStyles.Any, NumberFormatInfo.CurrentInfo, out taxValue);
 
             txtSubtotal.Text = string.Format("{0:f2}", (total - shippingValue - taxValue));
         }
@@ -587,9 +587,9 @@ namespace BrimeVia.BaseForms.TransactionForms
             double shippingValue = 0;
             double taxValue = 0;
 
-            double.TryParse(txtSubtotal.Text, NumberStyles.Any, NumberFormatInfo.InvariantInfo, out subTotalValue);
-            double.TryParse(txtShipping.Text, NumberStyles.Any, NumberFormatInfo.InvariantInfo, out shippingValue);
-            double.TryParse(txtTax.Text, System.Globalization.NumberStyles.Any, NumberFormatInfo.InvariantInfo, out taxValue);
+            double.TryParse(txtSubtotal.Text, NumberStyles.Any, NumberFormatInfo.CurrentInfo, out subTotalValue);
+            double.TryParse(txtShipping.Text, NumberStyles.Any, NumberFormatInfo.CurrentInfo, out shippingValue);
+            double.TryParse(txtTax.Text, System.Globalization.NumberStyles.Any, NumberFormatInfo.CurrentInfo, out taxValue);
 
             // This field, not txtTotal, is what payment validation checks against zero.
             _totalAmount = subTotalValue + shippingValue + taxValue;
