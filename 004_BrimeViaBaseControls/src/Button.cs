@@ -49,8 +49,9 @@ namespace BrimeVia.BaseControls
             set
             {
                 f_IsPrimaryButton = value;
-                // Changing the role immediately swaps image and text colour.
-                ResetButtonState();
+                // Changing the role immediately swaps image and text colour; through Enabled, so a
+                // disabled button keeps its grey look.
+                Enabled = Enabled;
             }
         }
 
@@ -80,7 +81,8 @@ namespace BrimeVia.BaseControls
                         break;
                 }
 
-                ResetButtonState();
+                // Through Enabled, so a disabled button gets the disabled image for the new length.
+                Enabled = Enabled;
             }
         }
 

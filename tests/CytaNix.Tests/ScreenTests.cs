@@ -100,6 +100,16 @@ public class ScreenTests
         finally { System.Threading.Thread.CurrentThread.CurrentCulture = culture; }
     }
 
+    // A disabled button keeps its grey look when its role or length is set.
+    [Fact]
+    public void DisabledButtonStaysGrey()
+    {
+        var b = new BrimeVia.BaseControls.Button { Enabled = false, IsPrimaryButton = true };
+        Assert.Equal((System.Drawing.Color.Gray, Cursors.Default), (b.ForeColor, b.Cursor));
+        b.SelectedButtonLength = BrimeVia.BaseControls.Button.ButtonLength.Long;
+        Assert.Equal((System.Drawing.Color.Gray, Cursors.Default), (b.ForeColor, b.Cursor));
+    }
+
     [Fact]
     public void CancelGivesUserCanceled()
     {
