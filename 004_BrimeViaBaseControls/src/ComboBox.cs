@@ -22,7 +22,8 @@ namespace BrimeVia.BaseControls
         public ComboBoxWExpirationMonth()
             : base()
         {
-            if (!this.DesignMode)
+            // DesignMode is always false in a constructor; the usage mode tells the designer apart.
+            if (System.ComponentModel.LicenseManager.UsageMode != System.ComponentModel.LicenseUsageMode.Designtime)
             {
                 for (int month = 1; month <= 12; month++)
                 {

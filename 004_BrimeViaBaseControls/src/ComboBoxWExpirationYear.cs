@@ -8,7 +8,8 @@ namespace BrimeVia.BaseControls
         public ComboBoxWExpirationYear()
             : base()
         {
-            if (!this.DesignMode)
+            // DesignMode is always false in a constructor; the usage mode tells the designer apart.
+            if (System.ComponentModel.LicenseManager.UsageMode != System.ComponentModel.LicenseUsageMode.Designtime)
             {
                 // Worked example: in 2024 this adds "24" through "34", eleven two-digit years.
                 for (int year = Convert.ToInt32(DateTime.Now.Year.ToString().Substring(2, 2)); year <= Convert.ToInt32(DateTime.Now.Year.ToString().Substring(2, 2)) + 10; year++)
