@@ -29,28 +29,29 @@ namespace BrimeVia.BaseControls
             {
 
                 System.Reflection.Assembly ModuleAssembly = System.Reflection.Assembly.GetExecutingAssembly();
-                Stream objStream;
-                objStream = ModuleAssembly.GetManifestResourceStream("BrimeVia.BaseControls.Resources.ISOCountryCodes.xml");
-                XmlDocument xmlDoc = new XmlDocument();
-                // This document is loaded but never used; the stream is rewound afterwards so the
-                // DataSet can read it again.
-                xmlDoc.Load(objStream);
+                using (Stream objStream = ModuleAssembly.GetManifestResourceStream("BrimeVia.BaseControls.Resources.ISOCountryCodes.xml"))
+                {
+                    XmlDocument xmlDoc = new XmlDocument();
+                    // This document is loaded but never used; the stream is rewound afterwards so the
+                    // DataSet can read it again.
+                    xmlDoc.Load(objStream);
 
 
-                // Without rewinding, ReadXml would start at the end of the stream left by the
-                // earlier load.
-                objStream.Seek(0, SeekOrigin.Begin);
+                    // Without rewinding, ReadXml would start at the end of the stream left by the
+                    // earlier load.
+                    objStream.Seek(0, SeekOrigin.Begin);
 
-                System.Data.DataSet ds = new System.Data.DataSet();
-                ds.ReadXml(objStream);
+                    System.Data.DataSet ds = new System.Data.DataSet();
+                    ds.ReadXml(objStream);
 
-                // DisplayMember and ValueMember are set after DataSource, and SelectedValue last,
-                // so the default code can be matched against CountryCode.
-                DataSource = ds.Tables["Country"];
-                base.DisplayMember = "CountryName";
-                base.ValueMember = "CountryCode";
+                    // DisplayMember and ValueMember are set after DataSource, and SelectedValue last,
+                    // so the default code can be matched against CountryCode.
+                    DataSource = ds.Tables["Country"];
+                    base.DisplayMember = "CountryName";
+                    base.ValueMember = "CountryCode";
 
-                SelectedValue = DefaultCountryCode;
+                    SelectedValue = DefaultCountryCode;
+                }
 
 
             }

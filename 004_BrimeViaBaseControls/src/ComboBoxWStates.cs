@@ -25,17 +25,18 @@ namespace BrimeVia.BaseControls
 
 
                 System.Reflection.Assembly ModuleAssembly = System.Reflection.Assembly.GetExecutingAssembly();
-                Stream objStream;
-                objStream = ModuleAssembly.GetManifestResourceStream("BrimeVia.BaseControls.Resources.ISOCountryCodes.xml");
-                XmlDocument xmlDoc = new XmlDocument();
-                xmlDoc.Load(objStream);
+                using (Stream objStream = ModuleAssembly.GetManifestResourceStream("BrimeVia.BaseControls.Resources.ISOCountryCodes.xml"))
+                {
+                    XmlDocument xmlDoc = new XmlDocument();
+                    xmlDoc.Load(objStream);
 
 
-                // Rewind needed because the XmlDocument load above consumed the stream.
-                objStream.Seek(0, SeekOrigin.Begin);
+                    // Rewind needed because the XmlDocument load above consumed the stream.
+                    objStream.Seek(0, SeekOrigin.Begin);
 
 
-                DSCC.ReadXml(objStream);
+                    DSCC.ReadXml(objStream);
+                }
 
 
 
