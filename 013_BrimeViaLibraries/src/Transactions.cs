@@ -235,16 +235,18 @@ namespace BrimeVia.Libraries
 
         public static string GetDefaultSettingsStringFromWS(VanRequest_v1 r)
         {
-            // This client is not wrapped in a using block, unlike the two calls above.
-            BrimeVia.Libraries.wsVan.wsVan ws = new wsVan.wsVan();
-            string vanResponse = "";
+            // The web service client is disposed once the call returns, including when it throws.
+            using (BrimeVia.Libraries.wsVan.wsVan ws = new wsVan.wsVan())
+            {
+                string vanResponse = "";
 
-            // The request is sent as serialised XML and the raw XML reply string is returned
-            // unparsed.
-            vanResponse = ws.ProcessRequest(r.ToXml());
+                // The request is sent as serialised XML and the raw XML reply string is returned
+                // unparsed.
+                vanResponse = ws.ProcessRequest(r.ToXml());
 
-            // Return the result
-            return vanResponse;
+                // Return the result
+                return vanResponse;
+            }
         }
     }
 }
