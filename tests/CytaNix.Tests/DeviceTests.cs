@@ -24,7 +24,7 @@ public class DeviceTests
     {
         Directory.CreateDirectory(Dir);
         foreach (string d in Directory.GetFiles(ProgramFixture.Bin + "CaptureDevices", "*.dll"))
-            if (!File.Exists(Dir + Path.GetFileName(d))) File.Copy(d, Dir + Path.GetFileName(d));
+            if (!File.Exists(Dir + Path.GetFileName(d)) || File.GetLastWriteTimeUtc(d) > File.GetLastWriteTimeUtc(Dir + Path.GetFileName(d))) File.Copy(d, Dir + Path.GetFileName(d), true);
     }
 
     // Runs a form's own handler, as its control would.
@@ -61,7 +61,14 @@ public class DeviceTests
     [Fact]
     public void SettingsChooseTheDeviceAndKeepIt()
     {
-        Assert.Equal(new object[] { "1", true, true }, Settings("1 - Clear Text Card Reader", true, true));
+        // A DLL that is no device (here a copy of a library) is skipped; the rest still load.
+        File.Copy(typeof(Request_v1).Assembly.Location, Dir + "Support.dll", true);
+        try
+        {
+            Assert.Equal(new object[] { "1", true, true }, Settings("1 - Clear Text Card Reader", true, true));
+            using (var d = new ApplicationSettings()) { d.Show(); Assert.True(Ui.Get<CheckBox>(d, "chkShowCaptureDevicePrompt").Checked); }
+        }
+        finally { File.Delete(Dir + "Support.dll"); }
         Assert.Empty(Settings("0 - Magensa", false, false));
         var s = new ApplicationSettings();
         Assert.Equal(new object[] { "BrimeVia.CaptureDevices.Device1.dll", "1", true, true },
@@ -101,8 +108,9 @@ public class DeviceTests
     public void SwipeFillsLocksAndSubmits()
     {
         var (s, boxes, sent) = Swipe(1, Track, false, false, Click);
-        Assert.Equal(new object[] { "XXXXXXXXXXXX1111", "09", "27", "DOE/JOHN", false, "Edit" }, new object[] { Ui.Get<TextBox>(s, "txtCardNumber").Text,
-            Ui.Get<ComboBox>(s, "ddlExpirationMonth").SelectedItem, Ui.Get<ComboBox>(s, "ddlExpirationYear").SelectedItem, Ui.Get<TextBox>(s, "txtBillingFirstName").Text, Open(s), Ui.Get<LinkLabel>(s, "lnkEditPayInfo").Text });
+        Assert.Equal(new object[] { "XXXXXXXXXXXX1111", "09", "27", "DOE/JOHN", false, false, "Edit" }, new object[] { Ui.Get<TextBox>(s, "txtCardNumber").Text,
+            Ui.Get<ComboBox>(s, "ddlExpirationMonth").SelectedItem, Ui.Get<ComboBox>(s, "ddlExpirationYear").SelectedItem, Ui.Get<TextBox>(s, "txtBillingFirstName").Text, Open(s),
+            Ui.Get<TextBox>(s, "txtBillingCity").Enabled, Ui.Get<LinkLabel>(s, "lnkEditPayInfo").Text });
         Assert.Contains("<ExternalDevice><Data>" + Track + "</Data><DeviceID>1</DeviceID></ExternalDevice>", string.Concat(sent.Split('\n').Select(l => l.Trim())));
         Assert.Equal(XMLResponseResult.Approved, Swipe(0, Track, false, true, Click).Item1.LastXMLResponseResult);
         Assert.Equal(XMLResponseResult.Declined, Swipe(0, Track.Replace("4111111111111111", "4111111111111112"), false, true, Click).Item1.LastXMLResponseResult);
@@ -110,6 +118,19 @@ public class DeviceTests
         bool locked = true;
         (s, boxes, sent) = Swipe(0, Track.Replace("2709", "2001"), false, true, x => { Click(x); locked = !Open(x); Call(x, "lnkEditPayInfo_LinkClicked", null, null); x.Close(); });
         Assert.True(locked && Open(s) && boxes[0].Contains("Expiration date") && sent == null);
+    }
+
+    // Before any swipe the devices give nothing; a swipe of track 1 alone gives its YYMM.
+    [Fact]
+    public void DevicesReadTrackOneAlone()
+    {
+        foreach (int n in new[] { 0, 1 })
+        {
+            var d = (IDevice)Activator.CreateInstanceFrom(Dir + "BrimeVia.CaptureDevices.Device" + n + ".dll", "BrimeVia.CaptureDevices.Device" + n).Unwrap();
+            Assert.Equal("", d.MaskedCardNumber() + d.ExpirationDate());
+            Call(d, "c_DeviceDataCaptured", Track.Remove(Track.IndexOf(';')));
+            Assert.Equal(("XXXXXXXXXXXX1111", "2709"), (d.MaskedCardNumber(), d.ExpirationDate()));
+        }
     }
 
     [Fact]

@@ -568,11 +568,11 @@ namespace BrimeVia.BaseForms.TransactionForms
             double shippingValue = 0;
             double taxValue = 0;
 
-            // Invariant culture means "." is always the decimal point whatever the machine locale;
-            // NumberStyles.Any also accepts currency symbols and thousands separators.
-            double.TryParse(txtTotal.Text, System.Globalization.NumberStyles.Any, NumberFormatInfo.InvariantInfo, out total);
-            double.TryParse(txtShipping.Text, NumberStyles.Any, NumberFormatInfo.InvariantInfo, out shippingValue);
-            double.TryParse(txtTax.Text, NumberStyles.Any, NumberFormatInfo.InvariantInfo, out taxValue);
+            // The machine locale, in which the amounts are written to the boxes, gives the decimal
+            // point; NumberStyles.Any also accepts currency symbols and thousands separators.
+            double.TryParse(txtTotal.Text, System.Globalization.NumberStyles.Any, NumberFormatInfo.CurrentInfo, out total);
+            double.TryParse(txtShipping.Text, NumberStyles.Any, NumberFormatInfo.CurrentInfo, out shippingValue);
+            double.TryParse(txtTax.Text, NumberStyles.Any, NumberFormatInfo.CurrentInfo, out taxValue);
 
             txtSubtotal.Text = string.Format("{0:f2}", (total - shippingValue - taxValue));
         }
@@ -587,9 +587,9 @@ namespace BrimeVia.BaseForms.TransactionForms
             double shippingValue = 0;
             double taxValue = 0;
 
-            double.TryParse(txtSubtotal.Text, NumberStyles.Any, NumberFormatInfo.InvariantInfo, out subTotalValue);
-            double.TryParse(txtShipping.Text, NumberStyles.Any, NumberFormatInfo.InvariantInfo, out shippingValue);
-            double.TryParse(txtTax.Text, System.Globalization.NumberStyles.Any, NumberFormatInfo.InvariantInfo, out taxValue);
+            double.TryParse(txtSubtotal.Text, NumberStyles.Any, NumberFormatInfo.CurrentInfo, out subTotalValue);
+            double.TryParse(txtShipping.Text, NumberStyles.Any, NumberFormatInfo.CurrentInfo, out shippingValue);
+            double.TryParse(txtTax.Text, System.Globalization.NumberStyles.Any, NumberFormatInfo.CurrentInfo, out taxValue);
 
             // This field, not txtTotal, is what payment validation checks against zero.
             _totalAmount = subTotalValue + shippingValue + taxValue;
@@ -991,7 +991,8 @@ namespace BrimeVia.BaseForms.TransactionForms
 
         /// <summary>
         /// Overrides every customer field at once, then reapplies UserGUI so fields the request
-        /// disables or hides stay that way even when Enabled is true.
+        /// disables or hides stay that way even when Enabled is true. After a successful swipe a
+        /// false is kept, so the swiped card's customer fields stay locked.
         /// </summary>
         private void toggleCustomerInformation(bool Enabled)
         {
@@ -1007,7 +1008,8 @@ namespace BrimeVia.BaseForms.TransactionForms
             txtBillingPhone.Enabled = Enabled;
             txtBillingZip.Enabled = Enabled;
             txtBillingFirstName.Enabled = Enabled;
-            UserGUI();
+            if (Enabled || !CardSuccessfullySwiped)
+                UserGUI();
         }
 
         #endregion
