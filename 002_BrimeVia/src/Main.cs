@@ -524,8 +524,16 @@ namespace BrimeVia
 
                     // LoadCaptureDevice is given only the file name, so a DLL found in a subfolder
                     // is looked up in the top folder and skipped unless a file with the same name
-                    // sits there too.
-                    tempCaptureDevice = LoadCaptureDevice(fi.Name);
+                    // sits there too. A DLL that is no device (no type named after the file) skips
+                    // only itself.
+                    try
+                    {
+                        tempCaptureDevice = LoadCaptureDevice(fi.Name);
+                    }
+                    catch (Exception)
+                    {
+                        continue;
+                    }
 
                     if (tempCaptureDevice != null)
                     {

@@ -105,6 +105,8 @@ public class ClientTests
         string dev = AppContext.BaseDirectory + "CaptureDevices/";
         Directory.CreateDirectory(dev);
         foreach (string d in Directory.GetFiles(ProgramFixture.Bin + "CaptureDevices")) File.Copy(d, dev + Path.GetFileName(d), true);
+        // A DLL that is no device is passed over.
+        File.Copy(typeof(Request_v1).Assembly.Location, dev + "Support.dll", true);
         var ws = Settings("BrimeVia.Libraries.Properties.Settings");
         string W = "BrimeVia_Libraries_wsVan_wsVan", url = (string)ws[W], down = "http://127.0.0.1:1/";
         using (Main m = new Main())
@@ -133,7 +135,7 @@ public class ClientTests
                 Assert.True(m.CurrentCaptureDevice == null && m.ShowCaptureDevicePromptOnLoad);
                 Assert.Equal(new object[] { null, "US" }, load("NOSUCHAPP", url).Skip(1));
             }
-            finally { ws[W] = url; }
+            finally { ws[W] = url; File.Delete(dev + "Support.dll"); }
     }
 
     [Fact]
