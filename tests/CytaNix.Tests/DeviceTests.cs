@@ -22,6 +22,7 @@ public class DeviceTests
     // The devices sit beside the running program; in this process that is the test's folder.
     public DeviceTests(ProgramFixture f)
     {
+        Ui.Settle();
         Directory.CreateDirectory(Dir);
         foreach (string d in Directory.GetFiles(ProgramFixture.Bin + "CaptureDevices", "*.dll"))
             if (!File.Exists(Dir + Path.GetFileName(d)) || File.GetLastWriteTimeUtc(d) > File.GetLastWriteTimeUtc(Dir + Path.GetFileName(d))) File.Copy(d, Dir + Path.GetFileName(d), true);

@@ -18,7 +18,7 @@ public class MultiplePaymentsTests
     const string Pay = "<PaymentType><Merchant><MerchantID>123456</MerchantID><MerchantKey>KEY123</MerchantKey></Merchant><TransactionBase><TransactionID>T{0}</TransactionID><TransactionType>{1}</TransactionType><Reference1>R{0}</Reference1><Amount>{2}</Amount></TransactionBase></PaymentType>";
     static readonly string Exp = "12" + (DateTime.Now.Year % 100 + 2).ToString("00");
 
-    public MultiplePaymentsTests(ProgramFixture f) { }
+    public MultiplePaymentsTests(ProgramFixture f) { Ui.Settle(); }
 
     // Two sales and an auth; the third sale's zero amount makes the gateway decline it.
     static MultiplePayments Open()

@@ -54,6 +54,10 @@ public class ProgramCollection : ICollectionFixture<ProgramFixture> { }
 // in this process.
 public static class Ui
 {
+    // Mono's engine-less WebBrowser clears a shared flag whenever any browser shuts down, also from a
+    // finalizer, and a screen being built meanwhile then fails; earlier tests' screens are finalized first.
+    public static void Settle() { GC.Collect(); GC.WaitForPendingFinalizers(); }
+
     public static T Get<T>(object o, string name)
     {
         for (Type t = o.GetType(); t != null; t = t.BaseType)

@@ -15,7 +15,7 @@ public class ScreenTests
     static readonly string NL = Environment.NewLine, NextYear = (DateTime.Now.Year % 100 + 1).ToString("00");
     readonly ProgramFixture fx;
 
-    public ScreenTests(ProgramFixture fixture) { fx = fixture; }
+    public ScreenTests(ProgramFixture fixture) { fx = fixture; Ui.Settle(); }
 
     static string Pay(int type, string tb, string rest) =>
         "<Request_v1><Application><ApplicationID>KEYED</ApplicationID></Application><Payments><PaymentType>" + Merchant
