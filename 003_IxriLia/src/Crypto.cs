@@ -96,9 +96,6 @@ namespace IxriLia
                 int nResult = cs.Read(byResult, 0, byResult.Length);
                 sResult = System.Text.Encoding.Default.GetString(byResult, 0, nResult);
             }
-            catch (Exception) {
-                throw;
-            }
             finally {
                 cs.Close();
                 ms.Close();

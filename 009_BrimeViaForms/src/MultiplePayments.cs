@@ -583,9 +583,8 @@ namespace BrimeVia.Forms
         private void UpdateUIAfterTransaction()
         {
             ProgressBar.Visible = false;
-            // Reports the gateway's outcome (or the void's, or the failure) with its response, then
-            // closes the form.
-            OnXMLProcessed(LastXMLResponseResult, XMLResponse);
+            // ProcessTransaction has stored the gateway's outcome (or the void's, or the failure)
+            // with its response; the form closes.
             Close();
         }
     }
