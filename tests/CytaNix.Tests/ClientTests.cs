@@ -52,8 +52,6 @@ public class ClientTests
 
     static void Click(Main m, string item) => Call(m, item + "ToolStripMenuItem_Click", null, EventArgs.Empty);
 
-    static ApplicationSettingsBase Settings(string type) => (ApplicationSettingsBase)typeof(Main).Assembly.GetType(type).GetProperty("Default").GetValue(null);
-
     [Fact]
     public void StartsOnceAndWritesItsRegistryValues()
     {
@@ -107,7 +105,7 @@ public class ClientTests
         foreach (string d in Directory.GetFiles(ProgramFixture.Bin + "CaptureDevices")) File.Copy(d, dev + Path.GetFileName(d), true);
         // A DLL that is no device is passed over.
         File.Copy(typeof(Request_v1).Assembly.Location, dev + "Support.dll", true);
-        var ws = Settings("BrimeVia.Libraries.Properties.Settings");
+        var ws = Ui.Settings("BrimeVia.Libraries.Properties.Settings");
         string W = "BrimeVia_Libraries_wsVan_wsVan", url = (string)ws[W], down = "http://127.0.0.1:1/";
         using (Main m = new Main())
             try
@@ -179,7 +177,7 @@ public class ClientTests
         {
             ToolStripMenuItem item(string n, string s = "") => Ui.Get<ToolStripMenuItem>(m, n + "ToolStripMenuItem" + s);
             int request() => (int)Call(m, "OnServerRequest", new InterprocessServer.Message(x));
-            var settings = Settings("BrimeVia.Properties.Settings");
+            var settings = Ui.Settings("BrimeVia.Properties.Settings");
             Click(m, "on");
             settings.Reload();
             Assert.True((bool)settings["Trace"] && !item("on").Enabled && item("off").Enabled);

@@ -55,7 +55,7 @@ public class DeviceTests
             Ui.Get<CheckBox>(s, "chkShowCaptureDevicePrompt").Checked = auto;
             Ui.Get<Button>(s, ok ? "btnOk" : "btnCancel").PerformClick();
         }
-        ((ApplicationSettingsBase)typeof(ApplicationSettings).Assembly.GetType("BrimeVia.Forms.Properties.Settings").GetProperty("Default").GetValue(null)).Reload();
+        Ui.Settings("BrimeVia.Forms.Properties.Settings").Reload();
         return got;
     }
 

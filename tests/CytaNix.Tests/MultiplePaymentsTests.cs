@@ -144,7 +144,7 @@ public class MultiplePaymentsTests
         var mp = Open();
         Click(mp, "Select", 0);
         Capture(mp);
-        var ws = (System.Configuration.ApplicationSettingsBase)typeof(MultiplePayments).Assembly.GetType("BrimeVia.Libraries.Properties.Settings").GetProperty("Default").GetValue(null);
+        var ws = Ui.Settings("BrimeVia.Libraries.Properties.Settings");
         string url = (string)ws["BrimeVia_Libraries_wsVan_wsVan"];
         ws["BrimeVia_Libraries_wsVan_wsVan"] = "http://127.0.0.1:1/";
         try { Submit(mp); } finally { ws["BrimeVia_Libraries_wsVan_wsVan"] = url; }

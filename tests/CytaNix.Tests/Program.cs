@@ -58,6 +58,8 @@ public static class Ui
     // finalizer, and a screen being built meanwhile then fails; earlier tests' screens are finalized first.
     public static void Settle() { GC.Collect(); GC.WaitForPendingFinalizers(); }
 
+    public static System.Configuration.ApplicationSettingsBase Settings(string type) => (System.Configuration.ApplicationSettingsBase)typeof(BrimeVia.Main).Assembly.GetType(type).GetProperty("Default").GetValue(null);
+
     public static T Get<T>(object o, string name)
     {
         for (Type t = o.GetType(); t != null; t = t.BaseType)
