@@ -477,7 +477,7 @@ namespace BrimeVia
 
                             if (deviceId != null)
                             {
-                                CurrentCaptureDevice = GetIDeviceByInt(deviceId);
+                                CurrentCaptureDevice = GetIDeviceById(deviceId);
                             }
 
                             if (startSwipe != null)
@@ -503,8 +503,8 @@ namespace BrimeVia
         /// <summary>
         /// Returns the IDevice interface for the capture device based on the passed in device id.
         /// </summary>
-        /// <param name="i">The device id</param>
-        private IDevice GetIDeviceByInt(string i)
+        /// <param name="deviceId">The device id</param>
+        private IDevice GetIDeviceById(string deviceId)
         {
             IDevice ret = null;
             string dllPath = AppDomain.CurrentDomain.BaseDirectory + "CaptureDevices\\";
@@ -544,7 +544,7 @@ namespace BrimeVia
 
             // An id with no installed device gives no device.
             string tempDeviceName = null;
-            captureDevices.TryGetValue(i.ToString(), out tempDeviceName);
+            captureDevices.TryGetValue(deviceId, out tempDeviceName);
             ret = LoadCaptureDevice(tempDeviceName);
 
             return ret;

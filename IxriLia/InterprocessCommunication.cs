@@ -131,9 +131,9 @@ namespace IxriLia
             {
                 string key = Guid.NewGuid().ToString();
                 string ackKey = Crypto.Encrypt(0, "SHARED-KEY-PLACEHOLDER", 1, key);
-                string ackResponse = Crypto.Encrypt(0, key, 1, "ACK");
+                string ackRequest = Crypto.Encrypt(0, key, 1, "ACK");
 
-                result = proxy.Process(ackKey, ackResponse, out response);
+                result = proxy.Process(ackKey, ackRequest, out response);
                 response = Crypto.Decrypt(0, key, 1, response);
 
                 if (response != "ACK")

@@ -70,8 +70,8 @@ Public Class Validation
 
         If data Is Nothing Then Return False
         ' The final label must be 2 to 4 letters.
-        Dim expr2 As String = "^[a-zA-Z0-9._%+-]+@[a-zA-Z0-9.-]+\.[a-zA-Z]{2,4}$"
-        If Not Regex.IsMatch(data, expr2) Then Return False
+        Dim expr As String = "^[a-zA-Z0-9._%+-]+@[a-zA-Z0-9.-]+\.[a-zA-Z]{2,4}$"
+        If Not Regex.IsMatch(data, expr) Then Return False
         If data.Length < min Or data.Length > max Then Return False
         Return True
 

@@ -12,7 +12,7 @@ using PaymentType = NorvaRen.Client.Request_v1.PaymentType;
 using NorvaRen.VAN;
 using VanRequest = NorvaRen.VAN.VanRequest_v1;
 using VanCCPayType = NorvaRen.VAN.VanRequest_v1.CreditCardPaymentType;
-using VanServiceType = NorvaRen.VAN.VanRequest_v1.ApplicationProfileType;
+using VanAppProfileType = NorvaRen.VAN.VanRequest_v1.ApplicationProfileType;
 
 using BrimeVia.BaseForms;
 using BrimeVia.BaseForms.TransactionForms;
@@ -73,7 +73,7 @@ namespace BrimeVia.Forms
             this.AutoScaleDimensions = new System.Drawing.SizeF(6F, 13F);
             this.ClientSize = new System.Drawing.Size(686, 518);
             this.Name = "CaptureByReference";
-            this.ShownStatusBarTimer = true;
+            this.ShowStatusBarTimer = true;
             this.Controls.SetChildIndex(this.panelBrowser, 0);
             this.Controls.SetChildIndex(this.pbProgress, 0);
             this.Controls.SetChildIndex(this.pbLogo, 0);
@@ -202,8 +202,8 @@ namespace BrimeVia.Forms
             VanRequest requestToVan = new VanRequest();
             VanCCPayType ccPayment;
             wsVan serviceCaller = new wsVan();
-            VanServiceType appProfile = new VanServiceType();
-            List<VanCCPayType> clbPayments = new List<VanCCPayType>();
+            VanAppProfileType appProfile = new VanAppProfileType();
+            List<VanCCPayType> ccPayments = new List<VanCCPayType>();
             
             if (UIRequired)
             {
@@ -218,10 +218,10 @@ namespace BrimeVia.Forms
             foreach (PaymentType payment in ClientRequest.Payments)
             {
                 ccPayment = new VanCCPayType(payment);
-                clbPayments.Add(ccPayment);
+                ccPayments.Add(ccPayment);
             }
 
-            requestToVan.CreditCardPayments = clbPayments.ToArray();
+            requestToVan.CreditCardPayments = ccPayments.ToArray();
 
             appProfile.Application = ClientRequest.Application;
             requestToVan.ApplicationProfile = appProfile;

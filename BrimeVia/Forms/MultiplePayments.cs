@@ -65,7 +65,7 @@ namespace BrimeVia.Forms
 
             btnCaptureSelected.Enabled = false;
 
-            ShownStatusBarTimer = false;
+            ShowStatusBarTimer = false;
             ShowStatusBarSecurityIcon = true;
             ShowStatusBarMultiplePaymentsIcon = true;
 

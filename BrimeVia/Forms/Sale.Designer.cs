@@ -134,8 +134,8 @@ namespace BrimeVia.Forms
             }
             else
             {
-                string strErrorMessage;
-                if (ClientRequestHasVaultGuid(out strErrorMessage))
+                string vaultGuid;
+                if (ClientRequestHasVaultGuid(out vaultGuid))
                 {
                     this.Close();
                 }
@@ -373,7 +373,7 @@ namespace BrimeVia.Forms
             this.AutoScaleDimensions = new System.Drawing.SizeF(6F, 13F);
             this.ClientSize = new System.Drawing.Size(686, 518);
             this.Name = "Sale";
-            this.ShownStatusBarTimer = true;
+            this.ShowStatusBarTimer = true;
             this.Load += new System.EventHandler(this.Sale_Load);
             this.Controls.SetChildIndex(this.panelBrowser, 0);
             this.Controls.SetChildIndex(this.pbProgress, 0);

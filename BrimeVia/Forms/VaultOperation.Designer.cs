@@ -122,7 +122,7 @@ namespace BrimeVia.Forms
             this.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font;
             this.Controls.Add(this.lblPaymentInfo);
             this.Name = "VaultOperation";
-            this.ShownStatusBarTimer = true;
+            this.ShowStatusBarTimer = true;
             this.Load += new System.EventHandler(this.VaultOperation_Load);
             this.FormClosing += new System.Windows.Forms.FormClosingEventHandler(this.VaultOperation_FormClosing);
             base.BeforeSubmit +=new System.EventHandler<BrimeVia.Classes.WizardCancelEventArgs>(VaultOperation_BeforeSubmit);

@@ -11,7 +11,7 @@ namespace BrimeVia.Forms {
     public partial class VaultOperation : BaseTransactionWizard {
         private System.ComponentModel.IContainer components = null;
         private string _originalUnMasked = "";
-        private bool _CarnumberEnabled = true;
+        private bool _CardNumberEnabled = true;
         private string _VaultService = "";
         private bool _isUpdate = false;
         private const string c_fieldValidationMessage = "The following fields have problems:";
@@ -26,7 +26,7 @@ namespace BrimeVia.Forms {
             : base(xmlRequest) {
             components = null;
             _originalUnMasked = "";
-            _CarnumberEnabled = true;
+            _CardNumberEnabled = true;
             _VaultService = "";
             _isUpdate = false;
             InitializeComponent();
@@ -108,10 +108,10 @@ namespace BrimeVia.Forms {
                 String[] PaymentInformationFromVaultGuidArray = this.PaymentInformationFromVaultGuid.Split(new char[] { '|' });
                 this._originalUnMasked = PaymentInformationFromVaultGuidArray[0].ToString();
 
-                bool isRetreive = false;
+                bool isRetrieve = false;
 
                 if (_VaultService.ToUpper().ToString() == "RETRIEVE") {
-                    isRetreive = true;
+                    isRetrieve = true;
                     this.txtCardNumber.Text = PaymentInformationFromVaultGuidArray[0].ToString();
                 } else if (_VaultService.ToUpper().ToString() == "UPDATE") {
                     this.txtCardNumber.Text = PaymentInformationFromVaultGuidArray[0].ToString();
@@ -125,9 +125,9 @@ namespace BrimeVia.Forms {
 
                 // Retrieve is read-only, so there is nothing to submit; the edit link appears only
                 // when the card is masked.
-                this.btnSubmit.Enabled = !isRetreive;
-                this.btnSubmit.Visible = !isRetreive;
-                this.lnkEditPayInfo.Visible = !isRetreive && !_isUpdate;
+                this.btnSubmit.Enabled = !isRetrieve;
+                this.btnSubmit.Visible = !isRetrieve;
+                this.lnkEditPayInfo.Visible = !isRetrieve && !_isUpdate;
 
                 if (PaymentInformationFromVaultGuidArray[1].Length == 4) {
                     ddlExpirationMonth.SelectedItem = PaymentInformationFromVaultGuidArray[1].Substring(0, 2);
@@ -141,7 +141,7 @@ namespace BrimeVia.Forms {
                 }
                 // The card number is editable only for an update; the expiry date is editable in
                 // every non-retrieve mode.
-                if (!isRetreive) TogglePaymentInformation(_isUpdate, true, false);
+                if (!isRetrieve) TogglePaymentInformation(_isUpdate, true, false);
             } else {
                 // Without stored card data only a create operation can go on.
                 if (_VaultService.ToUpper().ToString() != "CREATE") {
@@ -174,7 +174,7 @@ namespace BrimeVia.Forms {
                     // A disabled text box holds the masked text, so the unmasked number kept in
                     // _originalUnMasked is sent instead. The result has the form "number|MMYY",
                     // for example "4111111111111111|0327".
-                    if (_CarnumberEnabled)
+                    if (_CardNumberEnabled)
                         request.VaultProcess.Data = StripInvalidCharsFromCardNumber(txtCardNumber.Text) + "|";
                     else
                         request.VaultProcess.Data = StripInvalidCharsFromCardNumber(this._originalUnMasked) + "|";
@@ -241,7 +241,7 @@ namespace BrimeVia.Forms {
         #region Private Events & Methods
 
         private void lnkEditPayInfo_LinkClicked(object sender, LinkLabelLinkClickedEventArgs e) {
-            string errMSG;
+            string vaultGuid;
 
             // The link text doubles as its state, so these cases must match the text the resources
             // give the link, or a click does nothing.
@@ -249,7 +249,7 @@ namespace BrimeVia.Forms {
                 case "Edit":
                     TogglePaymentInformation(true, true, true);
                     lnkEditPayInfo.Text = "Cancel";
-                    if (ClientRequestHasVaultGuid(out errMSG)) {
+                    if (ClientRequestHasVaultGuid(out vaultGuid)) {
                         PaymentInformationFromVaultGuidModified = true;
                     }
                     break;
@@ -257,7 +257,7 @@ namespace BrimeVia.Forms {
                 case "Cancel":
                     lnkEditPayInfo.Text = "Edit";
 
-                    if (ClientRequestHasVaultGuid(out errMSG)) {
+                    if (ClientRequestHasVaultGuid(out vaultGuid)) {
                         String[] PaymentInformationFromVaultGuidArray = this.PaymentInformationFromVaultGuid.Split(new char[] { '|' });
 
                         if (_isUpdate) {
@@ -288,7 +288,7 @@ namespace BrimeVia.Forms {
             String invalidFields = "";
 
             //1st check Card number Mod10 Luhn check, on the number that will be sent (a masked box sends the stored one)
-            string cardNumberStripped = StripInvalidCharsFromCardNumber(_CarnumberEnabled ? txtCardNumber.Text : _originalUnMasked);
+            string cardNumberStripped = StripInvalidCharsFromCardNumber(_CardNumberEnabled ? txtCardNumber.Text : _originalUnMasked);
             int temp;
             if (Mod10(cardNumberStripped) == false) {
                 invalidFields += "Card number is not valid" + Environment.NewLine;
@@ -379,7 +379,7 @@ namespace BrimeVia.Forms {
         private void VaultOperation_BeforeSubmit(object sender, BrimeVia.Classes.WizardCancelEventArgs e) {
             // Read before validation so that CreateVANRequestObject knows whether the text box
             // holds a typed number or a masked one.
-            _CarnumberEnabled = this.txtCardNumber.Enabled;
+            _CardNumberEnabled = this.txtCardNumber.Enabled;
 
             if (!ValidCardInformation()) {
                 e.Cancel = true;

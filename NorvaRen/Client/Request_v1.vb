@@ -35,12 +35,12 @@ Public Class Request_v1
 
         Dim serializer As New XmlSerializer(GetType(Request_v1))
 
-        Dim sw As New StringReader(xml)
+        Dim reader As New StringReader(xml)
 
         ' Deserialize returns Object; assigning it to Request_v1 relies on implicit conversion.
-        Dim ret As Request_v1 = serializer.Deserialize(sw)
+        Dim ret As Request_v1 = serializer.Deserialize(reader)
 
-        sw.Close()
+        reader.Close()
 
         Return ret
 
@@ -57,14 +57,14 @@ Public Class Request_v1
 
         ' A StringWriter reports UTF-16 as its encoding, so the XML declaration in the result
         ' names utf-16 whatever encoding the text is later sent in.
-        Dim sb As New StringWriter()
+        Dim writer As New StringWriter()
 
-        serializer.Serialize(sb, Me)
+        serializer.Serialize(writer, Me)
 
         ' Closing keeps the written buffer, so ToString below still returns the XML.
-        sb.Close()
+        writer.Close()
 
-        Return sb.ToString
+        Return writer.ToString
 
     End Function
 

@@ -153,7 +153,7 @@ namespace BrimeVia.BaseForms.TransactionForms
 
 
 
-            ShownStatusBarTimer = true;
+            ShowStatusBarTimer = true;
             ShowStatusBarMultiplePaymentsIcon = false;
             ShowStatusBarSecurityIcon = true;
 
@@ -848,7 +848,7 @@ namespace BrimeVia.BaseForms.TransactionForms
         /// </summary>
         private void lnkEditPayInfo_LinkClicked(object sender, LinkLabelLinkClickedEventArgs e)
         {
-            string paymentInformationFromVaultGuid;
+            string vaultGuid;
             switch (lnkEditPayInfo.Text)
             {
                 case "Edit":
@@ -856,7 +856,7 @@ namespace BrimeVia.BaseForms.TransactionForms
                     toggleCustomerInformation(true);
                     lnkEditPayInfo.Text = "Cancel";
 
-                    if (ClientRequestHasVaultGuid(out paymentInformationFromVaultGuid))
+                    if (ClientRequestHasVaultGuid(out vaultGuid))
                     {
                         PaymentInformationFromVaultGuidModified = true;
                     }
@@ -873,7 +873,7 @@ namespace BrimeVia.BaseForms.TransactionForms
                 case "Cancel":
                     lnkEditPayInfo.Text = "Edit";
 
-                    if (ClientRequestHasVaultGuid(out paymentInformationFromVaultGuid))
+                    if (ClientRequestHasVaultGuid(out vaultGuid))
                     {
                         string[] vaultGuidParts = PaymentInformationFromVaultGuid.Split('|');
                         // Only the last four digits of the vault card number are shown; a first
@@ -1419,7 +1419,7 @@ namespace BrimeVia.BaseForms.TransactionForms
             this.Controls.Add(this.lblBillTo);
             this.Controls.Add(this.lblPaymentInfo);
             this.Name = "BaseBankcardWizard";
-            this.ShownStatusBarTimer = true;
+            this.ShowStatusBarTimer = true;
             this.Load += new System.EventHandler(this.BaseBankcardWizard_Load);
             this.FormClosing += new System.Windows.Forms.FormClosingEventHandler(this.BaseBankcardWizard_FormClosing);
             this.Shown += new System.EventHandler(this.BaseBankcardWizard_Shown);

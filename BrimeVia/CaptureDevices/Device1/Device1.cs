@@ -90,9 +90,9 @@ namespace BrimeVia.CaptureDevices
             // that '^' the result is empty.
             if (f_dataCaptured != null && f_dataCaptured.Contains("%B"))
             {
-                int endOfCCIndex = f_dataCaptured.IndexOf("^", f_dataCaptured.IndexOf("^") + 1);
-                if (endOfCCIndex >= 0)
-                    ccExpirationDate = f_dataCaptured.Substring(endOfCCIndex + 1, 4);
+                int endOfNameIndex = f_dataCaptured.IndexOf("^", f_dataCaptured.IndexOf("^") + 1);
+                if (endOfNameIndex >= 0)
+                    ccExpirationDate = f_dataCaptured.Substring(endOfNameIndex + 1, 4);
             }
             return ccExpirationDate;
         }
