@@ -292,7 +292,7 @@ namespace BrimeVia.Forms
                 // opens nothing.
                 switch (tranType)
                 {
-                    case 11:
+                    case (int)TransactionType.Sale + 10:
                         using (Sale sale = new Sale(request))
                         {
                             sale.CurrentCaptureDevice = CurrentCaptureDevice;
@@ -313,7 +313,7 @@ namespace BrimeVia.Forms
 
                         break;
 
-                    case 12:
+                    case (int)TransactionType.Auth + 10:
                         using (Auth auth = new Auth(request))
                         {
                             auth.CurrentCaptureDevice = CurrentCaptureDevice;
@@ -330,7 +330,7 @@ namespace BrimeVia.Forms
 
                         break;
 
-                    case 13:
+                    case (int)TransactionType.CaptureByRef + 10:
                         using (CaptureByReference cBR = new CaptureByReference(request))
                         {
                             cBR.CurrentCaptureDevice = CurrentCaptureDevice;
@@ -347,10 +347,10 @@ namespace BrimeVia.Forms
 
                         break;
 
-                    case 14:
+                    case (int)TransactionType.Void + 10:
                         break;
 
-                    case 15:
+                    case (int)TransactionType.Force + 10:
                         using (Force force = new Force(request))
                         {
                             force.CurrentCaptureDevice = CurrentCaptureDevice;
@@ -367,7 +367,7 @@ namespace BrimeVia.Forms
 
                         break;
 
-                    case 16:
+                    case (int)TransactionType.CreditByRef + 10:
                         using (CreditByReference cred = new CreditByReference(request))
                         {
                             cred.CurrentCaptureDevice = CurrentCaptureDevice;
@@ -384,7 +384,7 @@ namespace BrimeVia.Forms
 
                         break;
 
-                    case 17:
+                    case (int)TransactionType.Credit + 10:
                         using (Credit forcedCred = new Credit(request))
                         {
                             forcedCred.CurrentCaptureDevice = CurrentCaptureDevice;

@@ -85,20 +85,20 @@ namespace BrimeVia.Libraries
             // suffix.
             Dictionary<int, string> dic = new Dictionary<int, string>();
 
-            dic.Add(1, "Sale - NonUI");
-            dic.Add(2, "Auth - NonUI");
-            dic.Add(3, "Capture By Reference - NonUI");
-            dic.Add(4, "Void - NonUI");
-            dic.Add(5, "Force - NonUI");
-            dic.Add(6, "Credit By Reference - NonUI");
-            dic.Add(7, "Credit - NonUI");
-            dic.Add(11, "Sale");
-            dic.Add(12, "Auth");
-            dic.Add(13, "Capture By Reference");
-            dic.Add(14, "Void");
-            dic.Add(15, "Force");
-            dic.Add(16, "Credit By Reference");
-            dic.Add(17, "Credit");
+            dic.Add((int)TransactionType.Sale, "Sale - NonUI");
+            dic.Add((int)TransactionType.Auth, "Auth - NonUI");
+            dic.Add((int)TransactionType.CaptureByRef, "Capture By Reference - NonUI");
+            dic.Add((int)TransactionType.Void, "Void - NonUI");
+            dic.Add((int)TransactionType.Force, "Force - NonUI");
+            dic.Add((int)TransactionType.CreditByRef, "Credit By Reference - NonUI");
+            dic.Add((int)TransactionType.Credit, "Credit - NonUI");
+            dic.Add((int)TransactionType.Sale + 10, "Sale");
+            dic.Add((int)TransactionType.Auth + 10, "Auth");
+            dic.Add((int)TransactionType.CaptureByRef + 10, "Capture By Reference");
+            dic.Add((int)TransactionType.Void + 10, "Void");
+            dic.Add((int)TransactionType.Force + 10, "Force");
+            dic.Add((int)TransactionType.CreditByRef + 10, "Credit By Reference");
+            dic.Add((int)TransactionType.Credit + 10, "Credit");
 
             // Ids outside the table, such as 0 or 8, return an empty string instead of throwing.
             return (dic.ContainsKey(transactionID)) ? dic[transactionID] : string.Empty;
