@@ -15,7 +15,7 @@ namespace IxriLia
         /// <summary>
         /// Constructor for the class.
         /// </summary>
-        /// <param name="path">Fully qualified path of the program executable..</param>
+        /// <param name="path">Fully qualified path of the program executable.</param>
         public ProcessManager(string path)
         {
             _path = path;
@@ -24,7 +24,7 @@ namespace IxriLia
         /// <summary>
         /// Function get a count of active processes for the program.
         /// </summary>
-        /// <returns>The number of program program processes.</returns>
+        /// <returns>The number of program processes.</returns>
         public int GetProcessList()
         {
             _processes = Process.GetProcessesByName(Path.GetFileNameWithoutExtension(_path));

@@ -3,7 +3,6 @@ namespace BrimeVia.Libraries.wsVan {
     using System.Web.Services.Protocols;
     
     
-    // The namespace is the web-service default one; the stand-in answers in whatever namespace it is asked in.
     [System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.3053")]
     [System.Diagnostics.DebuggerStepThroughAttribute()]
     [System.ComponentModel.DesignerCategoryAttribute("code")]
