@@ -24,11 +24,6 @@ namespace BrimeVia.Forms {
 
         public VaultOperation(NorvaRen.Client.Request_v1 xmlRequest)
             : base(xmlRequest) {
-            components = null;
-            _originalUnMasked = "";
-            _CardNumberEnabled = true;
-            _VaultService = "";
-            _isUpdate = false;
             InitializeComponent();
             this.lnkEditPayInfo.Visible = false;
             this._VaultService = xmlRequest.VaultOperation.VaultStorage.Service.ToString();
