@@ -392,8 +392,6 @@ namespace BrimeVia
             {
                 try
                 {
-                    VanResponse_v1 resp = null;
-
                     Trace.Write("Downloading application profile");
 
                     vr.ApplicationProfile.Application = r.Application;
@@ -408,9 +406,7 @@ namespace BrimeVia
                     // parsed.
                     uriString = HttpUtility.UrlDecode(uriString);
 
-                    resp = VanResponse_v1.FromXml(uriString);
-
-                    appProfile = resp.ApplicationProfileResponse;
+                    appProfile = VanResponse_v1.FromXml(uriString).ApplicationProfileResponse;
 
                     Trace.Write("Downloaded application profile");
 
@@ -442,7 +438,7 @@ namespace BrimeVia
                 {
                     if (appProfile.Logo != null)
                     {
-                        imgByte = Convert.FromBase64String((string)appProfile.Logo);
+                        imgByte = Convert.FromBase64String(appProfile.Logo);
                     }
                 }
 
@@ -506,7 +502,6 @@ namespace BrimeVia
         /// <param name="deviceId">The device id</param>
         private IDevice GetIDeviceById(string deviceId)
         {
-            IDevice ret = null;
             string dllPath = AppDomain.CurrentDomain.BaseDirectory + "CaptureDevices\\";
 
             // This holds the device id and the assembly file name
@@ -545,9 +540,7 @@ namespace BrimeVia
             // An id with no installed device gives no device.
             string tempDeviceName = null;
             captureDevices.TryGetValue(deviceId, out tempDeviceName);
-            ret = LoadCaptureDevice(tempDeviceName);
-
-            return ret;
+            return LoadCaptureDevice(tempDeviceName);
         }
 
         /// <summary>
@@ -943,7 +936,7 @@ namespace BrimeVia
                 // the catch and restarts the timer.
                 testForHostResponseRequest.Timeout = 900;
 
-                HttpWebResponse httpWebResponse = ((HttpWebResponse)testForHostResponseRequest.GetResponse());
+                HttpWebResponse httpWebResponse = (HttpWebResponse)testForHostResponseRequest.GetResponse();
 
                 if (httpWebResponse.StatusCode.Equals(HttpStatusCode.OK))
                 {

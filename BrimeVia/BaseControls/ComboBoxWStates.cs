@@ -57,7 +57,7 @@ namespace BrimeVia.BaseControls
 
                 // Single quotes are doubled so a code containing an apostrophe cannot break the
                 // filter expression.
-                string filterExpression = "CountryCode='" + CountryCode.ToString().Replace("'", "''") + "'";
+                string filterExpression = "CountryCode='" + CountryCode.Replace("'", "''") + "'";
 
                 DataView dv = new DataView(DSCC.Tables["State"], filterExpression, "", DataViewRowState.CurrentRows);
 

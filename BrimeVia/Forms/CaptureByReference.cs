@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Windows.Forms;
 
 using BrimeVia.Libraries;
-using BrimeVia.Libraries.wsVan;
 
 using NorvaRen.Client;
 using Request = NorvaRen.Client.Request_v1;
@@ -201,7 +200,6 @@ namespace BrimeVia.Forms
         {
             VanRequest requestToVan = new VanRequest();
             VanCCPayType ccPayment;
-            wsVan serviceCaller = new wsVan();
             VanAppProfileType appProfile = new VanAppProfileType();
             List<VanCCPayType> ccPayments = new List<VanCCPayType>();
             

@@ -187,7 +187,7 @@ namespace BrimeVia.Forms
                     {
                         for (int i = 0; i <= VANRequest.CreditCardPayments.Length - 1; i++)
                         {
-                            if ((VANRequest.CreditCardPayments[i] as Request_v1.PaymentType).TransactionBase.TransactionID == tranID)
+                            if (VANRequest.CreditCardPayments[i].TransactionBase.TransactionID == tranID)
                             {
                                 crdPmt = i;
                                 break;
@@ -424,7 +424,7 @@ namespace BrimeVia.Forms
                             // A payment already collected is replaced by the newer one; one not
                             // yet collected is appended. The first response becomes VANRequest as
                             // it stands.
-                            if ((VANRequest.CreditCardPayments[i] as Request_v1.PaymentType).TransactionBase.TransactionID == (change as Request_v1.PaymentType).TransactionBase.TransactionID)
+                            if (VANRequest.CreditCardPayments[i].TransactionBase.TransactionID == change.TransactionBase.TransactionID)
                             {
                                 foundPayment = true;
                                 VANRequest.CreditCardPayments[i] = change;
@@ -452,7 +452,7 @@ namespace BrimeVia.Forms
                     bool foundPayment = false;
                     foreach (VanRequest_v1.CreditCardPaymentType payment in VANRequest.CreditCardPayments)
                     {
-                        if (row.Cells["TransactionID"].Value.ToString() == (payment as Request_v1.PaymentType).TransactionBase.TransactionID)
+                        if (row.Cells["TransactionID"].Value.ToString() == payment.TransactionBase.TransactionID)
                         {
                             foundPayment = true;
 
@@ -513,7 +513,7 @@ namespace BrimeVia.Forms
             AsyncCallback cb = new AsyncCallback(ProcessTransactionEnded);
             // ProcessTransaction runs on a thread-pool thread, and ProcessTransactionEnded runs
             // when it finishes, also off the UI thread.
-            IAsyncResult result = del.BeginInvoke(cb, null);
+            del.BeginInvoke(cb, null);
         }
 
         protected void ProcessTransaction()

@@ -295,7 +295,7 @@ namespace BrimeVia.Forms
         private void Sale_Load(object sender, EventArgs e)
         {
             this.TopMost = true;
-            BrimeVia.Libraries.Logging.Trace.Write(this.Name.ToString() +  ".Topmost = " + this.TopMost.ToString());
+            BrimeVia.Libraries.Logging.Trace.Write(this.Name +  ".Topmost = " + this.TopMost.ToString());
         }
 
         private string nonNullSpace(object x, bool appendSpace)

@@ -101,15 +101,15 @@ namespace BrimeVia.Forms {
                 // The stored value has the form "number|MMYY"; for example "4111111111111111|0327"
                 // gives the number, month "03" and year "27".
                 String[] PaymentInformationFromVaultGuidArray = this.PaymentInformationFromVaultGuid.Split(new char[] { '|' });
-                this._originalUnMasked = PaymentInformationFromVaultGuidArray[0].ToString();
+                this._originalUnMasked = PaymentInformationFromVaultGuidArray[0];
 
                 bool isRetrieve = false;
 
-                if (_VaultService.ToUpper().ToString() == "RETRIEVE") {
+                if (_VaultService.ToUpper() == "RETRIEVE") {
                     isRetrieve = true;
-                    this.txtCardNumber.Text = PaymentInformationFromVaultGuidArray[0].ToString();
-                } else if (_VaultService.ToUpper().ToString() == "UPDATE") {
-                    this.txtCardNumber.Text = PaymentInformationFromVaultGuidArray[0].ToString();
+                    this.txtCardNumber.Text = PaymentInformationFromVaultGuidArray[0];
+                } else if (_VaultService.ToUpper() == "UPDATE") {
+                    this.txtCardNumber.Text = PaymentInformationFromVaultGuidArray[0];
                     this._isUpdate = true;
                 } else {
                     // Only the last four digits are shown; for example "4111111111111111" appears
@@ -139,7 +139,7 @@ namespace BrimeVia.Forms {
                 if (!isRetrieve) TogglePaymentInformation(_isUpdate, true, false);
             } else {
                 // Without stored card data only a create operation can go on.
-                if (_VaultService.ToUpper().ToString() != "CREATE") {
+                if (_VaultService.ToUpper() != "CREATE") {
                     this.Close();
                     return;
                 }
@@ -256,7 +256,7 @@ namespace BrimeVia.Forms {
                         String[] PaymentInformationFromVaultGuidArray = this.PaymentInformationFromVaultGuid.Split(new char[] { '|' });
 
                         if (_isUpdate) {
-                            this.txtCardNumber.Text = PaymentInformationFromVaultGuidArray[0].ToString();
+                            this.txtCardNumber.Text = PaymentInformationFromVaultGuidArray[0];
                         } else
                             txtCardNumber.Text = "XXXX-XXXX-XXXX-" + PaymentInformationFromVaultGuidArray[0].Substring(PaymentInformationFromVaultGuidArray[0].Length - 4);
 

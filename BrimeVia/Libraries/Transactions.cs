@@ -238,14 +238,9 @@ namespace BrimeVia.Libraries
             // The web service client is disposed once the call returns, including when it throws.
             using (BrimeVia.Libraries.wsVan.wsVan ws = new wsVan.wsVan())
             {
-                string vanResponse = "";
-
                 // The request is sent as serialised XML and the raw XML reply string is returned
                 // unparsed.
-                vanResponse = ws.ProcessRequest(r.ToXml());
-
-                // Return the result
-                return vanResponse;
+                return ws.ProcessRequest(r.ToXml());
             }
         }
     }

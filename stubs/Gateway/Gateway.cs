@@ -289,7 +289,7 @@ static class Gateway
         Request_v1.PersonType p = x.P.Customer ?? new Request_v1.PersonType();
         Request_v1.Level2Type l2 = x.P.Level2 ?? (x.P.Level3 != null ? x.P.Level3.Level2 : null);
         Request_v1.AddressType a = p.Address ?? new Request_v1.AddressType();
-        string name = p.Name == null ? "" : ((p.Name.FirstName + " " + p.Name.LastName).Trim());
+        string name = p.Name == null ? "" : (p.Name.FirstName + " " + p.Name.LastName).Trim();
         t.Rows.Add(new string('X', x.Card.Length - 4) + Last4(x.Card), x.Exp, name, a.Country, a.AddressLine1, a.City, a.ZipCode, a.EmailAddress, a.Telephone, a.Fax, a.State,
             x.P.TransactionBase.Reference1, l2 != null ? l2.CustomerNumber : null, l2 != null ? (object)l2.TaxAmount : DBNull.Value,
             x.P.Level3 != null ? (object)x.P.Level3.ShippingAmount : DBNull.Value, x.Amount);

@@ -367,9 +367,9 @@ namespace BrimeVia.BaseForms.TransactionForms
 
                         // Pull the card number from the Payment Information from Vault Guid information.  This data is given
                         // precedence over the information in the mask textbox.
-						if (p_cardNumberPieces[0].ToString().Trim().Length > 0)
+						if (p_cardNumberPieces[0].Trim().Length > 0)
                         {
-							p_cardNumber = p_cardNumberPieces[0].ToString().Trim();
+							p_cardNumber = p_cardNumberPieces[0].Trim();
                         }
                     }
 
@@ -740,7 +740,7 @@ namespace BrimeVia.BaseForms.TransactionForms
 
         private void btnSwipeCard_Click(object sender, EventArgs e)
         {
-            string originalText = lnkEditPayInfo.Text.ToString();
+            string originalText = lnkEditPayInfo.Text;
 
             try
             {
@@ -755,7 +755,6 @@ namespace BrimeVia.BaseForms.TransactionForms
                     txtCardNumber.Text = CurrentCaptureDevice.MaskedCardNumber();
                     lnkEditPayInfo.Visible = true;
                     lnkEditPayInfo.Text = "Edit";
-                    string t = CurrentCaptureDevice.ExpirationDate();
                     // The device's expiration string is read as YYMM, the reverse of the vault's
                     // MMYY: "2709" gives month "09" and year "27".
                     ddlExpirationMonth.SelectedItem = CurrentCaptureDevice.ExpirationDate().Substring(2, 2);
@@ -773,7 +772,7 @@ namespace BrimeVia.BaseForms.TransactionForms
                     // Takes the name only when the two "^" separators are more than three
                     // characters apart, so a near-empty name field between them leaves the typed
                     // name alone.
-                    if (CurrentCaptureDevice.Data().ToString().LastIndexOf("^") > CurrentCaptureDevice.Data().ToString().IndexOf("^") + 3 )
+                    if (CurrentCaptureDevice.Data().LastIndexOf("^") > CurrentCaptureDevice.Data().IndexOf("^") + 3 )
                     {
                         string p_FullName = txtBillingFirstName.Text.Trim();
                         string p_NameFromCard = "";
@@ -781,8 +780,8 @@ namespace BrimeVia.BaseForms.TransactionForms
                         // The name is the text strictly between the first and last "^": for
                         // "B123^DOE/JOHN^2709" the start is 5 and the length is 13 - 1 - 4 = 8,
                         // giving "DOE/JOHN".
-                        p_NameFromCard= CurrentCaptureDevice.Data().ToString().Substring(CurrentCaptureDevice.Data().ToString().IndexOf("^") + 1
-                       , (CurrentCaptureDevice.Data().ToString().LastIndexOf("^")-1) -  CurrentCaptureDevice.Data().ToString().IndexOf("^"));
+                        p_NameFromCard= CurrentCaptureDevice.Data().Substring(CurrentCaptureDevice.Data().IndexOf("^") + 1
+                       , (CurrentCaptureDevice.Data().LastIndexOf("^")-1) -  CurrentCaptureDevice.Data().IndexOf("^"));
 
                         //Only update the full name in the account holder name textbox if the card name is non-empty
                         if ( p_NameFromCard.Trim().Length > 0 )
